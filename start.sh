@@ -1,0 +1,18 @@
+#!/usr/bin/env bash
+# Starts the program: builds it when needed, prepares the data folder ./data from the shipped
+# schema (src/Schema) and templates (src/Templates) when it is missing, then runs it on Mono.
+set -euo pipefail
+cd "$(dirname "$0")"
+exe=src/bin/Debug/net48/peldeRen.exe
+[ -f "$exe" ] || dotnet build src/peldeRen.vbproj -nologo -v:q
+if [ ! -d data ]; then
+  mkdir -p data/dbase/backup data/Import data/sqlserver data/sage
+  [ -d src/Templates ] && cp -r src/Templates/. data/
+  python3 - <<'PY'
+import sqlite3
+for db, sql in [("data/dbase/Company1.mdb", "company"), ("data/quabeRix.mdb", "licence"), ("data/Plan.mdb", "plan")]:
+    c = sqlite3.connect(db); c.executescript(open("src/Schema/%s.sql" % sql).read()); c.commit(); c.close()
+PY
+fi
+export MONO_IOMAP=all PATH="$PWD/stubs/Office:$PATH" PELDEREN_SQLSERVER_DIR="$PWD/data/sqlserver"
+exec mono "$exe" "$@"

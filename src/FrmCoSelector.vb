@@ -12,7 +12,7 @@ Public Class FrmCoSelector
         For Each f As FileInfo In New DirectoryInfo(ProPath & "\dbase").GetFiles()
             If LCase(f.Extension) = ".mdb" Or LCase(f.Extension) = ".accdb" Then ListBox1.Items.Add(f.Name)
         Next
-        If ListBox1.Items.Contains(Dbsource) Then ListBox1.SelectedItem = Dbsource Else If ListBox1.Items.Count > 0 Then ListBox1.SelectedIndex = 0
+        If ListBox1.Items.Count > 0 Then ListBox1.SelectedIndex = Math.Max(0, ListBox1.Items.IndexOf(If(Dbsource, "")))
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click, ListBox1.DoubleClick

@@ -19,7 +19,7 @@ Public Class FrmDimDrill
         SQL = "Select myserver,dbase,userid from CC " & _
         "WHERE CC = ?+left('______',?);"
             Dim SQLComm As OleDbCommand = New OleDbCommand(SQL, SQLConnection)
-            SQLComm.Parameters.AddWithValue("?", Left(CCTemp, CoDigits))
+            SQLComm.Parameters.AddWithValue("?", Strings.Left(CCTemp, CoDigits))
             SQLComm.Parameters.AddWithValue("?", Int(6 - CoDigits))
             Dim rdr As OleDbDataReader = SQLComm.ExecuteReader()
 

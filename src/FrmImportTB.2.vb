@@ -12,8 +12,8 @@ Partial Public Class FrmImportTB
     Dim balce As Double
     Dim Match As Integer
     Dim row As DataRow
-    Dim ds As DataSet
-    Dim dt As DataTable
+    Dim ds As New DataSet
+    Dim dt As New DataTable
     Dim da As OleDbDataAdapter
     Dim i, Cnt, Rowcnt As Integer
     Dim strConn As String

@@ -313,7 +313,7 @@ Partial Public Class FrmImportTB
         End Using
     End Sub
 
-    Public Sub DeleteOrphansOld()
+    Public Sub DeleteOrphansOld() Handles ToolStripButton6.Click
         Using dtconCoA As New OleDbConnection(strConnection)
             dtconCoA.Open()
             Dim comCoA As New OleDbCommand

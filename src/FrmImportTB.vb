@@ -7,43 +7,11 @@ Imports FarPoint.Win.Spread.CellType
 Partial Public Class FrmImportTB
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents ToolStripTextBox1 As ToolStripTextBox
-    Friend WithEvents ToolStripComboBox1 As ToolStripComboBox
-    Friend WithEvents OpenFileDialog1 As OpenFileDialog
-    Friend WithEvents ToolStripProgressBar1 As ToolStripProgressBar
-    Friend WithEvents ss As FarPoint.Win.Spread.FpSpread
-    Friend WithEvents RichTextBox1 As RichTextBox
-    Friend WithEvents Label3 As Label
-    Friend WithEvents Label2 As Label
-    Friend WithEvents Label1 As Label
-    Friend WithEvents CheckBox3 As CheckBox
-    Friend WithEvents CheckBox2 As CheckBox
-    Friend WithEvents Button1 As Button
-    Friend WithEvents CheckBox7 As CheckBox
-    Friend WithEvents CheckBox6 As CheckBox
-    Friend WithEvents CheckBox5 As CheckBox
-    Friend WithEvents CheckBox4 As CheckBox
-    Friend WithEvents Button2 As Button
-    Friend WithEvents CheckBox1 As CheckBox
-    Friend WithEvents ComboBox1 As ComboBox
-    Friend WithEvents ComboBox2 As ComboBox
-    Friend WithEvents GroupBox1 As GroupBox
-    Friend WithEvents ToolStripButton5 As ToolStripButton
-    Friend WithEvents ToolStripButton6 As ToolStripButton
-    Friend WithEvents ToolStripButton7 As ToolStripButton
-    Friend WithEvents ToolStripButton8 As ToolStripButton
-    Friend WithEvents Button4 As Button
-    Friend WithEvents ToolStripComboBox2 As ToolStripComboBox
-    Friend WithEvents GroupBox2 As GroupBox
-    Friend WithEvents ToolStripSeparator3 As ToolStripSeparator
-    Friend WithEvents Label5 As Label
-    Friend WithEvents Label4 As Label
-    Friend WithEvents GroupBox3 As GroupBox
 
     Private SQL As String
     Private fs As Integer
-    Private ReadOnly txt As TextCellType
-    Private ReadOnly dbct As NumberCellType
+    Private ReadOnly txt As New TextCellType
+    Private ReadOnly dbct As New NumberCellType
 
     Private Sub FrmImportTB_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         dbct.ShowSeparator = True

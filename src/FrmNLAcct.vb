@@ -3,56 +3,13 @@ Imports FarPoint.Win.Spread.Model
 Partial Public Class FrmNLAcct
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
-    Friend WithEvents SS As FarPoint.Win.Spread.FpSpread
-    Friend WithEvents SheetView1 As FarPoint.Win.Spread.SheetView
-    Friend WithEvents ToolStripComboBox2 As System.Windows.Forms.ToolStripComboBox
-    Friend WithEvents ToolStripTextBox1 As System.Windows.Forms.ToolStripTextBox
-    Friend WithEvents ToolStripTextBox2 As System.Windows.Forms.ToolStripTextBox
-    Friend WithEvents ToolStripTextBox4 As System.Windows.Forms.ToolStripTextBox
-    Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ToolStripButton2 As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ToolStripButton3 As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ToolStripButton4 As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ToolStripComboBox3 As System.Windows.Forms.ToolStripComboBox
-    Friend WithEvents ToolStripLabel3 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents ToolStripLabel4 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents ToolStripLabel5 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents ToolStripLabel6 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents ToolStripLabel8 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents ToolStripLabel9 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents Panel1 As System.Windows.Forms.Panel
-    Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
-    Friend WithEvents ToolStripTextBox6 As System.Windows.Forms.ToolStripTextBox
-    Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
-    Friend WithEvents ToolStripLabel1 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents TextBox5 As System.Windows.Forms.TextBox
-    Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
-    Friend WithEvents Button5 As System.Windows.Forms.Button
-    Friend WithEvents ToolStripLabel7 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents ToolStripLabel10 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents ToolStripLabel2 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents CheckBox3 As System.Windows.Forms.CheckBox
-    Friend WithEvents ToolStripButton5 As System.Windows.Forms.ToolStripButton
-    Friend WithEvents CheckBox4 As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBox5 As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBox6 As System.Windows.Forms.CheckBox
-    Friend WithEvents ToolStripLabel11 As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents ToolStripComboBox1 As System.Windows.Forms.ToolStripComboBox
-    Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents Button1 As System.Windows.Forms.Button
-    Friend WithEvents ComboBox2 As System.Windows.Forms.ComboBox
-    Friend WithEvents Button2 As System.Windows.Forms.Button
-    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
 
     Dim i As Integer
-    Private ReadOnly dbct As FarPoint.Win.Spread.CellType.NumberCellType
-    Private ReadOnly dbct2 As FarPoint.Win.Spread.CellType.NumberCellType
+    Private ReadOnly dbct As New FarPoint.Win.Spread.CellType.NumberCellType
+    Private ReadOnly dbct2 As New FarPoint.Win.Spread.CellType.NumberCellType
     Dim Match As Boolean
-    Private ReadOnly bord As FarPoint.Win.LineBorder
-    Private ReadOnly bordTopBottom As FarPoint.Win.LineBorder
+    Private ReadOnly bord As New FarPoint.Win.LineBorder(Color.Black, 1, False, False, True, False)
+    Private ReadOnly bordTopBottom As New FarPoint.Win.LineBorder(Color.Black, 1, False, True, False, True)
     Dim Loading As Boolean
 
 

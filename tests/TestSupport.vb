@@ -39,7 +39,7 @@ Public Module Ui
                                 AddHandler tm.Tick, AddressOf Answer
                                 tm.Start()
                                 AddHandler pump.Load, Sub() ready.Set()
-                                Application.Run(pump)
+                                System.Windows.Forms.Application.Run(pump)
                             End Sub)
         t.SetApartmentState(ApartmentState.STA)
         t.IsBackground = True
@@ -49,7 +49,7 @@ Public Module Ui
 
     ''' <summary>Closes a modal message box or input box that the program is waiting on.</summary>
     Private Sub Answer(sender As Object, e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+        For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Modal Then Continue For
             Dim box = f.Controls.OfType(Of TextBox).FirstOrDefault()
             If f.GetType().Name = "MessageBoxForm" Then
@@ -151,7 +151,7 @@ Public Module TestProgram
     ''' <summary>Closes every window of the program without ending the test's message loop.</summary>
     Public Sub StopProgram()
         _peldeRen.Main.Changeco = True
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+        For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList()
             If f.GetType().Assembly Is GetType(_peldeRen.Main).Assembly AndAlso f.MdiParent Is Nothing Then f.Close() : f.Dispose()
         Next
         _peldeRen.Main.Changeco = False

@@ -7,7 +7,8 @@ exe=src/bin/Debug/net48/peldeRen.exe
 [ -f "$exe" ] || dotnet build src/peldeRen.vbproj -nologo -v:q
 if [ ! -d data ]; then
   mkdir -p data/dbase/backup data/Import data/sqlserver data/sage
-  [ -d src/Templates ] && cp -r src/Templates/. data/
+  cp -r src/Templates/. data/ && rm data/README.md
+  mkdir -p data/Custom/Company1 && cp data/Custom/Dashboard.xlsx data/Custom/Company1/
   python3 - <<'PY'
 import sqlite3
 for db, sql in [("data/dbase/Company1.mdb", "company"), ("data/quabeRix.mdb", "licence"), ("data/Plan.mdb", "plan")]:

@@ -114,13 +114,13 @@ Public Module TestProgram
         Directory.CreateDirectory(Path.Combine(dir, "dbase", "backup"))
         Directory.CreateDirectory(Path.Combine(dir, "Import"))
         Dim templates = Path.Combine(RepoRoot, "src", "Templates")
-        If Directory.Exists(templates) Then
-            For Each f In Directory.GetFiles(templates, "*", SearchOption.AllDirectories)
-                Dim target = Path.Combine(dir, f.Substring(templates.Length + 1))
-                Directory.CreateDirectory(Path.GetDirectoryName(target))
-                File.Copy(f, target)
-            Next
-        End If
+        For Each f In Directory.GetFiles(templates, "*", SearchOption.AllDirectories)
+            Dim target = Path.Combine(dir, f.Substring(templates.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            File.Copy(f, target)
+        Next
+        Directory.CreateDirectory(Path.Combine(dir, "Custom", "Co1"))
+        File.Copy(Path.Combine(dir, "Custom", "Dashboard.xlsx"), Path.Combine(dir, "Custom", "Co1", "Dashboard.xlsx"))
         Exec(Path.Combine(dir, "dbase", "Co1.mdb"), File.ReadAllText(Path.Combine(RepoRoot, "src", "Schema", "company.sql")))
         Exec(Path.Combine(dir, "quabeRix.mdb"), File.ReadAllText(Path.Combine(RepoRoot, "src", "Schema", "licence.sql")))
         Exec(Path.Combine(dir, "Plan.mdb"), File.ReadAllText(Path.Combine(RepoRoot, "src", "Schema", "plan.sql")))

@@ -21,13 +21,19 @@ Public Module Ui
     Public Sub Run(body As Action)
         If pump Is Nothing OrElse pump.IsDisposed OrElse Not pump.IsHandleCreated Then StartPump()
         Dim err As Exception = Nothing
-        pump.Invoke(CType(Sub()
-                              Try
-                                  body()
-                              Catch ex As Exception
-                                  err = ex
-                              End Try
-                          End Sub, MethodInvoker))
+        Dim done = pump.BeginInvoke(CType(Sub()
+                                              Try
+                                                  body()
+                                              Catch ex As Exception
+                                                  err = ex
+                                              End Try
+                                          End Sub, MethodInvoker))
+        If Not done.AsyncWaitHandle.WaitOne(TimeSpan.FromSeconds(120)) Then
+            ' The UI thread is stuck (a dialog nobody answers): leave it and start a new one next time.
+            Dim open = String.Join(", ", System.Windows.Forms.Application.OpenForms.Cast(Of Form).Select(Function(f) f.Name & " '" & f.Text & "'"))
+            pump = Nothing
+            Throw New TimeoutException("The program did not return within 120 s; open forms: " & open)
+        End If
         If err IsNot Nothing Then Throw New Exception(err.Message, err)
     End Sub
 
@@ -53,7 +59,7 @@ Public Module Ui
             If Not f.Modal Then Continue For
             Dim box = f.Controls.OfType(Of TextBox).FirstOrDefault()
             If f.GetType().Name = "MessageBoxForm" Then
-                Messages.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                Messages.Add(f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
                 f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
             ElseIf box IsNot Nothing Then
                 box.Text = If(Inputs.Count > 0, Inputs.Dequeue(), "")

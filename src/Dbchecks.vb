@@ -96,10 +96,11 @@ Module Dbchecks
         Next
     End Sub
 
-    ''' <summary>Deletes NL rows without an account and fills Null fields: text with '0' (Meth1 'ENTER'), numbers with 0.</summary>
+    ''' <summary>Deletes NL rows without an account and fills Null fields: text with '0' (Meth1 'ENTER', ACCTName the ACCT), numbers with 0.</summary>
     Public Sub RemoveBlanks()
         Exec("DELETE FROM NL WHERE ACCT Is Null or ACCT=''")
         Exec("UPDATE NL SET Meth1='ENTER' WHERE Meth1 Is Null")
+        Exec("UPDATE NL SET ACCTName=ACCT WHERE ACCTName Is Null")
         FillNulls("NL", "CCName,Sect,ACCTGP0,ACCTGP1,ACCTGP2,ACCTGP3,ACCTGP4,Meth2,Meth3,Ddays,Cdays,Sdays,INV1,INV2,INV3,INV4,INV5,INV6,INV7,INV8,INV9,INV10",
             "0", "ACCT,CC,TYPE,ACCTName,ACCTGP5,ACCTGP6,ACCTGP7,ACCTGP8,Meth1,CFLINE,Notes,LinkFile,LinkUpdated")
     End Sub

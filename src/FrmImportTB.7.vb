@@ -26,7 +26,7 @@ Partial Public Class FrmImportTB
     End Sub
 
     ''' <summary>
-    ''' Import NL by month: reads range NL of the chosen file (the layout Button4 exports) back into NL
+    ''' Import NL by month: reads range NL (else the first sheet) of the chosen file, in the layout Button4 exports, back into NL
     ''' for the series in ComboBox2. B and E rows come as BF plus monthly movements and are stored as
     ''' balances; missing accounts are added. The ledger is then recalculated.
     ''' </summary>
@@ -50,7 +50,8 @@ Partial Public Class FrmImportTB
               cn As New OleDbConnection(strConnection)
             cnXL.Open()
             cn.Open()
-            Dim rdr As OleDbDataReader = New OleDbCommand("SELECT * FROM NL", cnXL).ExecuteReader()
+            Dim src As String = If(cnXL.GetSchema("Tables", New String() {Nothing, Nothing, "NL", Nothing}).Rows.Count > 0, "NL", "[Sheet1$]")
+            Dim rdr As OleDbDataReader = New OleDbCommand("SELECT * FROM " & src, cnXL).ExecuteReader()
             Dim cmd As New OleDbCommand With {.Connection = cn}
             While rdr.Read()
                 If IsDBNull(rdr("ACCT")) Then Continue While

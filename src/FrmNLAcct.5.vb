@@ -4,7 +4,7 @@ Partial Public Class FrmNLAcct
     Inherits System.Windows.Forms.Form
 
     Dim Vartext As String
-    Dim nPL(Mnthsfwd), nBS(Mnthsfwd) As Integer
+    Dim nPL(), nBS() As Integer
     Dim M3 As String
 
     ''' <summary>
@@ -16,6 +16,7 @@ Partial Public Class FrmNLAcct
     Sub List()
         Dim wasLoading As Boolean = Loading
         Loading = True
+        ReDim nPL(Mnthsfwd), nBS(Mnthsfwd)
         Dim d As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
         Using conn As New OleDbConnection(strConnection)
             conn.Open()

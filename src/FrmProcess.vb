@@ -231,19 +231,19 @@ Public Class FrmProcess
                     If MsgBox("Do you want to copy data from Version1 to Version2?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         ' The delete comes first so the department's rows aren't doubled. The
                         ' INSERT below reuses the same single Dept parameter.
-                        command.CommandText = "DELETE from NL2 where Dept = ?;"
+                        command.CommandText = "DELETE from NL2 where " & Dept & " = ?;"
                         command.Parameters.AddWithValue("?", VarDept & "")
                         command.ExecuteNonQuery()
-                        command.CommandText = "INSERT INTO NL2 SELECT * FROM NL1 where Dept = ?;"
+                        command.CommandText = "INSERT INTO NL2 SELECT * FROM NL1 where " & Dept & " = ?;"
                         command.ExecuteNonQuery()
                         command.Parameters.Clear()
                     End If
                 ElseIf ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 2).Text = 1 Then
                     If MsgBox("Do you want to copy data from Version2 to MAIN?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                        command.CommandText = "DELETE from NL where Dept = ?;"
+                        command.CommandText = "DELETE from NL where " & Dept & " = ?;"
                         command.Parameters.AddWithValue("?", VarDept & "")
                         command.ExecuteNonQuery()
-                        command.CommandText = "INSERT INTO NL SELECT * FROM NL2 where Dept = ?;"
+                        command.CommandText = "INSERT INTO NL SELECT * FROM NL2 where " & Dept & " = ?;"
                         command.ExecuteNonQuery()
                         command.Parameters.Clear()
                     End If

@@ -13,6 +13,7 @@ Public Class FrmRegister
         Dim Digits()
         Dim Serial1 As String
         Serial1 = Replace(TextBox2.Text, "-", "")
+        If Not Serial1 Like "?########*" Then MsgBox("Incorrect key") : Exit Sub
 
         ReDim Digits(13)
         Digits(0) = Mid(Serial1, 1, 1)

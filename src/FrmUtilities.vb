@@ -24,7 +24,7 @@ Public Class FrmUtilities
                 Using conn As OleDbConnection = New OleDbConnection(strConnection)
                     conn.Open()
                     ds = New DataSet
-                    SQL = "SELECT ACCT from NL WHERE CC = ? order by ACCT,Ref;"
+                    SQL = "SELECT ACCT, Ref from NL WHERE CC = ? order by ACCT,Ref;"
                     da = New OleDbDataAdapter(SQL, conn)
                     ' Appending "" turns a Nothing CC into an empty string.
                     da.SelectCommand.Parameters.AddWithValue("@CC", CC & "")
@@ -129,7 +129,7 @@ Public Class FrmUtilities
             cmd.ExecuteNonQuery()
             cn.Close()
         End Using
-        MsgBox("Database converted to 10 Yr Forecast")
+        MsgBox("Database converted to " & Yrsfwd & " Yr Forecast")
     End Sub
 
     Private Sub Button6_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button6.Click

@@ -28,8 +28,8 @@ Public Class FrmVers
             bm_oledbReader = bm_oledbdatacom.ExecuteReader
 
             ' Versno ends as the first number missing from an unbroken run starting at 1. With
-            ' rows 1, 2 and 4 it ends as 3, so a new version fills the gap. It is set only here,
-            ' on load.
+            ' rows 1, 2 and 4 it ends as 3, so a new version fills the gap. Each new version
+            ' moves it on to the next free number.
             Versno = 1
             While bm_oledbReader.Read
                 If Int(bm_oledbReader(0)) = Versno Then
@@ -58,7 +58,7 @@ Public Class FrmVers
                 cmd2.Parameters.AddWithValue("@CC", "" & CC)
                 Dim reader2 As OleDbDataReader
                 reader2 = cmd2.ExecuteReader
-                If bm_oledbReader.HasRows Then
+                If reader2.HasRows Then
                     Do While reader2.Read
                         ToolStripComboBox2.Items.Add(reader2(0))
                     Loop
@@ -102,6 +102,7 @@ Public Class FrmVers
                 cmd.ExecuteNonQuery()
                 NoVersions = NoVersions + 1
                 MsgBox("Verion" & Versno & " has been created")
+                Do : Versno += 1 : Loop While DoesTableExist("NL" & Versno)
                 cn.Close()
             End Using
 

@@ -479,9 +479,9 @@ Public Class MDIParent1
         FrmCloseMgt()
         If ActiveFrm <> "" Then
             Dim frmClass As New Form
-            ' This only works if the form's Name matches its class name in namespace _peldeRen.
-            ' The lookup ignores case and throws if no such type exists.
-            frmClass = CreateInstance(Type.GetType("_peldeRen." & ActiveFrm, True, True))
+            ' The form's Name must match its class name. Its default instance is reopened, the one
+            ' other screens write to.
+            frmClass = CallByName(My.Forms, ActiveFrm, CallType.Get)
             If Not frmClass Is Nothing Then
                 FrmOpenMgt(frmClass)
             End If

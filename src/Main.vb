@@ -763,8 +763,8 @@ Module Main
             MDIParent1.AdminMenu.Enabled = False
             MDIParent1.FileMenu.Enabled = False
             MDIParent1.ReportsToolStripMenuItem.Enabled = False
-            ' Every toolbar item is disabled first. Button 4 alone is then enabled again when
-            ' staff are active.
+            ' Every toolbar item is disabled first. The Staff button alone is then enabled again
+            ' when staff are active.
             For Each ctlItem As ToolStripItem In MDIParent1.ToolStrip.Items 'Disable all
                 ctlItem.Enabled = False
             Next
@@ -773,7 +773,7 @@ Module Main
             MDIParent1.YrPlanToolToolStripMenuItem.Enabled = False
 
             If EmpActive = True Then
-                MDIParent1.ToolStripButton4.Enabled = True
+                MDIParent1.ToolStripButton6.Enabled = True
             End If
         End If
 
@@ -794,7 +794,7 @@ Module Main
         ' This runs after the Staff block, so Payroll False hides staff items that EmpActive had
         ' shown.
         If Payroll = False Then
-            MDIParent1.ToolStripButton4.Visible = False
+            MDIParent1.ToolStripButton6.Visible = False
             MDIParent1.StaffToolStripMenuItem.Visible = False
         End If
 

@@ -212,6 +212,15 @@ Namespace Global.System.Data.OleDb
                     Target = L(1).T
                     Dim iJ = IndexOfW(L, "JOIN"), iSt = IndexOfW(L, "SET")
                     If iJ > 0 AndAlso iJ < iSt Then Return UpdateJoin(L, iJ, iSt)
+                    Dim iW = IndexOfW(L, "WHERE", iSt)      ' SET NL.x = ..  ->  SET x = ..
+                    For i = If(iW < 0, L.Count, iW) - 3 To iSt + 1 Step -1
+                        If (L(i - 1).Is_(",") OrElse i = iSt + 1) AndAlso L(i + 1).Is_(".") Then L.RemoveRange(i, 2)
+                    Next
+                Case "CREATE"       ' Jet's COUNTER key is SQLite's autoincrement key
+                    Dim C = L.Last.Kids
+                    For i = C.Count - 3 To 1 Step -1
+                        If C(i).Is_("COUNTER") AndAlso C(i + 1).Is_("PRIMARY") Then C(i) = New Tk("W"c, "INTEGER") : C.Insert(i + 3, New Tk("W"c, "AUTOINCREMENT"))
+                    Next
                 Case "SELECT"
                     NameExprs(L)
                     Dim iInto = IndexOfW(L, "INTO")

@@ -60,7 +60,12 @@ Public Module Ui
             Dim box = f.Controls.OfType(Of TextBox).FirstOrDefault()
             If f.GetType().Name = "MessageBoxForm" Then
                 Messages.Add(f.Text & ": " & CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
-                f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
+                f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), If(f.Controls.Cast(Of Control).Any(Function(c) c.Text = "Yes"), DialogResult.Yes, DialogResult.OK))
+            ElseIf f.GetType().Name = "DialogForm" AndAlso f.Tag Is Nothing Then
+                ' Mono's file dialog, once: the next Inputs entry is typed as the file name, then Save/Open.
+                f.Tag = "answered"
+                f.Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = If(Inputs.Count > 0, Inputs.Dequeue(), "")
+                f.Controls.OfType(Of Button).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
             ElseIf box IsNot Nothing Then
                 box.Text = If(Inputs.Count > 0, Inputs.Dequeue(), "")
                 f.DialogResult = DialogResult.OK
@@ -78,12 +83,8 @@ End Module
 Public Module TestProgram
     Public ReadOnly RepoRoot As String = FindRoot()
 
-    Private Function FindRoot() As String
-        Dim d = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        While Not Directory.Exists(Path.Combine(d.FullName, "src", "Schema"))
-            d = d.Parent
-        End While
-        Return d.FullName
+    Private Function FindRoot(<System.Runtime.CompilerServices.CallerFilePath> Optional here As String = "") As String
+        Return Path.GetDirectoryName(Path.GetDirectoryName(here))
     End Function
 
     ''' <summary>Runs SQL text against a SQLite file (the company, licence or plan database).</summary>

@@ -15,5 +15,7 @@ for db, sql in [("data/dbase/Company1.mdb", "company"), ("data/quabeRix.mdb", "l
     c = sqlite3.connect(db); c.executescript(open("src/Schema/%s.sql" % sql).read()); c.commit(); c.close()
 PY
 fi
-export MONO_IOMAP=all PATH="$PWD/stubs/Office:$PATH" PELDEREN_SQLSERVER_DIR="$PWD/data/sqlserver"
+# Sage 50's ODBC DSN: a SQLite file through unixODBC's SQLite driver.
+[ -f data/odbc.ini ] || printf '[SageLine50v23]\nDriver=SQLite3\nDatabase=%s/data/sage/SageLine50v23.db\n' "$PWD" > data/odbc.ini
+export MONO_IOMAP=all PATH="$PWD/stubs/Office:$PATH" PELDEREN_SQLSERVER_DIR="$PWD/data/sqlserver" ODBCINI="$PWD/data/odbc.ini"
 exec mono "$exe" "$@"

@@ -118,60 +118,70 @@ Partial Class Frm5Plan
         Me.ToolStripTextBox1.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox1.Name = "ToolStripTextBox1"
         Me.ToolStripTextBox1.Size = New System.Drawing.Size(25, 31)
+        Me.ToolStripTextBox1.Control.MinimumSize = Me.ToolStripTextBox1.Size
         '
         'ToolStripTextBox2
         '
         Me.ToolStripTextBox2.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox2.Name = "ToolStripTextBox2"
         Me.ToolStripTextBox2.Size = New System.Drawing.Size(25, 31)
+        Me.ToolStripTextBox2.Control.MinimumSize = Me.ToolStripTextBox2.Size
         '
         'ToolStripTextBox3
         '
         Me.ToolStripTextBox3.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox3.Name = "ToolStripTextBox3"
         Me.ToolStripTextBox3.Size = New System.Drawing.Size(25, 31)
+        Me.ToolStripTextBox3.Control.MinimumSize = Me.ToolStripTextBox3.Size
         '
         'ToolStripTextBox4
         '
         Me.ToolStripTextBox4.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox4.Name = "ToolStripTextBox4"
         Me.ToolStripTextBox4.Size = New System.Drawing.Size(25, 31)
+        Me.ToolStripTextBox4.Control.MinimumSize = Me.ToolStripTextBox4.Size
         '
         'ToolStripTextBox5
         '
         Me.ToolStripTextBox5.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox5.Name = "ToolStripTextBox5"
         Me.ToolStripTextBox5.Size = New System.Drawing.Size(25, 31)
+        Me.ToolStripTextBox5.Control.MinimumSize = Me.ToolStripTextBox5.Size
         '
         'ToolStripTextBox6
         '
         Me.ToolStripTextBox6.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox6.Name = "ToolStripTextBox6"
         Me.ToolStripTextBox6.Size = New System.Drawing.Size(25, 31)
+        Me.ToolStripTextBox6.Control.MinimumSize = Me.ToolStripTextBox6.Size
         '
         'ToolStripTextBox7
         '
         Me.ToolStripTextBox7.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox7.Name = "ToolStripTextBox7"
         Me.ToolStripTextBox7.Size = New System.Drawing.Size(25, 31)
+        Me.ToolStripTextBox7.Control.MinimumSize = Me.ToolStripTextBox7.Size
         '
         'ToolStripTextBox8
         '
         Me.ToolStripTextBox8.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox8.Name = "ToolStripTextBox8"
         Me.ToolStripTextBox8.Size = New System.Drawing.Size(25, 31)
+        Me.ToolStripTextBox8.Control.MinimumSize = Me.ToolStripTextBox8.Size
         '
         'ToolStripTextBox9
         '
         Me.ToolStripTextBox9.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox9.Name = "ToolStripTextBox9"
         Me.ToolStripTextBox9.Size = New System.Drawing.Size(25, 31)
+        Me.ToolStripTextBox9.Control.MinimumSize = Me.ToolStripTextBox9.Size
         '
         'ToolStripTextBox10
         '
         Me.ToolStripTextBox10.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox10.Name = "ToolStripTextBox10"
         Me.ToolStripTextBox10.Size = New System.Drawing.Size(25, 31)
+        Me.ToolStripTextBox10.Control.MinimumSize = Me.ToolStripTextBox10.Size
         '
         'ToolStripButton4
         '

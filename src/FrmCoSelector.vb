@@ -66,6 +66,7 @@ Public Class FrmCoSelector
         End If
         User = strUserid
         VER = ""
+        CC = "______"
         CheckdbVersion(a("Version") & "")
         LoadPeriod()
         CalcPeriods()

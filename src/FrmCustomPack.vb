@@ -103,7 +103,7 @@ Public Class FrmCustomPack
             fil = dir.GetFiles("*.xls*")
             For Each file In fil
 
-                collectionA.Add(file.Name)
+                collectionA.Add("Favourites\" & file.Name)
             Next
         End If
 
@@ -746,9 +746,8 @@ Public Class FrmCustomPack
                     ' 2 on the P&L and column 3 on the balance sheet.
                     If Action1 = "PL" Then nShtRow = 1
                     SS1.ActiveSheet.ColumnHeader.Cells(2, i + nShtRow).Font = New Font("MS Sans Serif", 10, (FontStyle.Bold))
-                    ' Only CYFCT, NYFCT and FYFCT replace TS here. For any other format, TS keeps
-                    ' whatever value it already holds from earlier use.
-                    If TType = "CYFCT" Or TType = "NYFCT" Or TType = "FYFCT" Then TS = TType
+                    ' The year formats and Budget set TS; the MgtAccs formats leave it as it is.
+                    If TType = "Budget" Then TS = "CYBUD" Else If TType = "CYFCT" Or TType = "NYFCT" Or TType = "FYFCT" Or Strings.Left(TType, 3) = "FCT" Then TS = TType
                     ' Periods holds consecutive 12-month blocks: year k starts at Periods(12*k +
                     ' 1). For example, FCT4 with i = 1 reads Periods(37). bfTS is the prior year's
                     ' period 12, used as the balance-sheet opening figure.
@@ -1129,7 +1128,7 @@ Public Class FrmCustomPack
                     nShtRow = 2
                     If Action1 = "PL" Then nShtRow = 1
                     SS1.ActiveSheet.ColumnHeader.Cells(2, i + nShtRow).Font = New Font("MS Sans Serif", 10, (FontStyle.Bold))
-                    If TType = "CYFCT" Or TType = "NYFCT" Or TType = "FYFCT" Then TS = TType
+                    If TType = "Budget" Then TS = "CYBUD" Else If TType = "CYFCT" Or TType = "NYFCT" Or TType = "FYFCT" Or Strings.Left(TType, 3) = "FCT" Then TS = TType
                     If TS = "CYFCT" Or TS = "CYBUD" Or TS = "CYBUD2" Then
 
                         SS1.ActiveSheet.ColumnHeader.Cells(2, i + nShtRow).Text = Periods(i)

@@ -80,6 +80,7 @@ Partial Class FrmFAAcct
         Me.ToolStripTextBox1.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox1.Name = "ToolStripTextBox1"
         Me.ToolStripTextBox1.Size = New System.Drawing.Size(100, 25)
+        Me.ToolStripTextBox1.Control.MinimumSize = Me.ToolStripTextBox1.Size
         '
         'ToolStripLabel2
         '
@@ -104,12 +105,14 @@ Partial Class FrmFAAcct
         Me.ToolStripTextBox2.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox2.Name = "ToolStripTextBox2"
         Me.ToolStripTextBox2.Size = New System.Drawing.Size(100, 25)
+        Me.ToolStripTextBox2.Control.MinimumSize = Me.ToolStripTextBox2.Size
         '
         'ToolStripTextBox5
         '
         Me.ToolStripTextBox5.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox5.Name = "ToolStripTextBox5"
         Me.ToolStripTextBox5.Size = New System.Drawing.Size(50, 25)
+        Me.ToolStripTextBox5.Control.MinimumSize = Me.ToolStripTextBox5.Size
         '
         'ToolStripLabel4
         '
@@ -131,6 +134,7 @@ Partial Class FrmFAAcct
         Me.ToolStripTextBox3.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox3.Name = "ToolStripTextBox3"
         Me.ToolStripTextBox3.Size = New System.Drawing.Size(100, 25)
+        Me.ToolStripTextBox3.Control.MinimumSize = Me.ToolStripTextBox3.Size
         '
         'ToolStripLabel5
         '
@@ -152,6 +156,7 @@ Partial Class FrmFAAcct
         Me.ToolStripTextBox4.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox4.Name = "ToolStripTextBox4"
         Me.ToolStripTextBox4.Size = New System.Drawing.Size(100, 25)
+        Me.ToolStripTextBox4.Control.MinimumSize = Me.ToolStripTextBox4.Size
         '
         'ToolStripLabel7
         '
@@ -164,6 +169,7 @@ Partial Class FrmFAAcct
         Me.ToolStripTextBox6.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox6.Name = "ToolStripTextBox6"
         Me.ToolStripTextBox6.Size = New System.Drawing.Size(68, 25)
+        Me.ToolStripTextBox6.Control.MinimumSize = Me.ToolStripTextBox6.Size
         '
         'ToolStripLabel8
         '
@@ -176,6 +182,7 @@ Partial Class FrmFAAcct
         Me.ToolStripTextBox7.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox7.Name = "ToolStripTextBox7"
         Me.ToolStripTextBox7.Size = New System.Drawing.Size(47, 25)
+        Me.ToolStripTextBox7.Control.MinimumSize = Me.ToolStripTextBox7.Size
         '
         'ToolStripLabel9
         '
@@ -188,6 +195,7 @@ Partial Class FrmFAAcct
         Me.ToolStripTextBox8.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox8.Name = "ToolStripTextBox8"
         Me.ToolStripTextBox8.Size = New System.Drawing.Size(47, 25)
+        Me.ToolStripTextBox8.Control.MinimumSize = Me.ToolStripTextBox8.Size
         '
         'ToolStrip2
         '
@@ -245,6 +253,7 @@ Partial Class FrmFAAcct
         Me.ToolStripTextBox9.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox9.Name = "ToolStripTextBox9"
         Me.ToolStripTextBox9.Size = New System.Drawing.Size(200, 25)
+        Me.ToolStripTextBox9.Control.MinimumSize = Me.ToolStripTextBox9.Size
         '
         'ss
         '

@@ -558,11 +558,10 @@ Public Class FrmImportDims
                     Do While dr1.Read()
                         For i = 0 To 4
                             If Not IsDBNull(dr1(i)) Then
-                                ss.text = dr1(i)
+                                ss.ActiveSheet.Cells(RowCnt, i).Text = dr1(i)
                             End If
                         Next
-                        ss.Col = ss.Col + 1
-                        ss.text = "Orphan Account Removed"
+                        ss.ActiveSheet.Cells(RowCnt, 5).Text = "Orphan Account Removed"
                         cmd1.CommandText = "DELETE FROM NL where NL.ACCT=? and NL.CC=?;"
                         cmd1.Parameters.Clear()
                         cmd1.Parameters.AddWithValue("@ACCT", "" & dr1(0))

@@ -310,12 +310,13 @@ L0:
                     Else
                         SQL = "Select ACCT, CC, ACCTName, TYPE, ACCTGP0, ACCTGP1, ACCTGP2, ACCTGP3, ACCTGP4, Sect, " & Ser & "_1, " & Ser & "_2, " & Ser & "_3, " & Ser & "_4, " & Ser & "_5, " & Ser & "_6, " & Ser & "_7, " & Ser & "_8, " & Ser & "_9, " & Ser & "_10, " & Ser & "_11, " & Ser & "_12 from NL where ACCT=? and CC=? and Left(TYPE, 1) <> 'B' and Left(TYPE, 1) <> 'E' and Left(TYPE, 1) <> 'S'"
                     End If
-                    Dim adoOLEdbcommand1 = New OleDbCommand(SQL1, oleConnection)
-                    adoOLEdbcommand1.Parameters.AddWithValue("@CC", ToolStripComboBox1.Text)
+                    Dim adoOLEdbcommand1 = New OleDbCommand(SQL, adOLEdbconnection)
+                    adoOLEdbcommand1.Parameters.AddWithValue("@ACCT", OleDbDataReader(0))
+                    adoOLEdbcommand1.Parameters.AddWithValue("@CC", OleDbDataReader(1))
                     Dim OleDbDataReader1 As OleDbDataReader = adoOLEdbcommand1.ExecuteReader
                     If OleDbDataReader1.HasRows = False Then
                         For x = 0 To OleDbDataReader1.FieldCount - 2
-                            ss1.ActiveSheet.Cells(RowCnt, x).Text = OleDbDataReader(x)
+                            ss1.ActiveSheet.Cells(RowCnt, x).Text = OleDbDataReader(x) & ""
                         Next
                         ss1.ActiveSheet.Cells(RowCnt, OleDbDataReader1.FieldCount).Text = "Missing Account Added"
                         ' Only the descriptive columns are inserted; the months are written by the
@@ -396,19 +397,20 @@ L0:
                     da.Update(ds, "MyData2")
                     dt.Clear()
 
-                    SQL1 = "Select ACCT, CC, AcctName, TYPE, ACCTGP0, ACCTGP1, ACCTGP2, ACCTGP3, ACCTGP4, Sect, " & Ser & "_1*" & R1 & " as Per1, " & Ser & "_2*" & R2 & " as Per2, " & Ser & "_3*" & R3 & " as Per3, " & Ser & "_4*" & R4 & " as Per4, " & Ser & "_5*" & R5 & " as Per5, " & Ser & "_6*" & R6 & " as Per6, " & Ser & "_7*" & R7 & " as Per7, " & Ser & "_8*" & R8 & " as Per8, " & Ser & "_9*" & R9 & " as Per9, " & Ser & "_10*" & R10 & " as Per10, " & Ser & "_11*" & R11 & " as Per11, " & Ser & "_12*" & R12 & " as Per12 from NL where CC like ? and Left(TYPE, 1) <> 'B' and Left(TYPE, 1) <> 'E' and Left(TYPE, 1) <> 'S';"
+                    SQL1 = "Select ACCT, CC, AcctName, TYPE, ACCTGP0, ACCTGP1, ACCTGP2, ACCTGP3, ACCTGP4, Sect, " & Ser & "_1*" & R1 & " as Per1, " & Ser & "_2*" & R2 & " as Per2, " & Ser & "_3*" & R3 & " as Per3, " & Ser & "_4*" & R4 & " as Per4, " & Ser & "_5*" & R5 & " as Per5, " & Ser & "_6*" & R6 & " as Per6, " & Ser & "_7*" & R7 & " as Per7, " & Ser & "_8*" & R8 & " as Per8, " & Ser & "_9*" & R9 & " as Per9, " & Ser & "_10*" & R10 & " as Per10, " & Ser & "_11*" & R11 & " as Per11, " & Ser & "_12*" & R12 & " as Per12 from NL where CC like ? and Left(TYPE, 1) = 'S';"
                     Dim adOLEdbcommand2 = New OleDbCommand(SQL1, oleConnection)
                     adOLEdbcommand2.Parameters.AddWithValue("@CC", ToolStripComboBox1.Text)
                     Dim OleDbDataReader2 As OleDbDataReader = adOLEdbcommand2.ExecuteReader
                     RowCnt = 0
                     While OleDbDataReader2.Read()
                         SQL = "Select ACCT, CC, ACCTName, TYPE, ACCTGP0, ACCTGP1, ACCTGP2, ACCTGP3, ACCTGP4, Sect, " & Ser & "_1, " & Ser & "_2, " & Ser & "_3, " & Ser & "_4, " & Ser & "_5, " & Ser & "_6, " & Ser & "_7, " & Ser & "_8, " & Ser & "_9, " & Ser & "_10, " & Ser & "_11, " & Ser & "_12 from NL where ACCT=? and CC=? and Left(TYPE, 1) = 'S'"
-                        Dim adoOLEdbcommand3 = New OleDbCommand(SQL1, oleConnection)
-                        adoOLEdbcommand3.Parameters.AddWithValue("@CC", ToolStripComboBox1.Text)
+                        Dim adoOLEdbcommand3 = New OleDbCommand(SQL, adOLEdbconnection)
+                        adoOLEdbcommand3.Parameters.AddWithValue("@ACCT", OleDbDataReader2(0))
+                        adoOLEdbcommand3.Parameters.AddWithValue("@CC", OleDbDataReader2(1))
                         Dim OleDbDataReader3 As OleDbDataReader = adoOLEdbcommand3.ExecuteReader
                         If OleDbDataReader3.HasRows = False Then
                             For x = 0 To OleDbDataReader3.FieldCount - 2
-                                ss1.ActiveSheet.Cells(RowCnt, x).Text = OleDbDataReader2(x)
+                                ss1.ActiveSheet.Cells(RowCnt, x).Text = OleDbDataReader2(x) & ""
                             Next
                             ss1.ActiveSheet.Cells(RowCnt, OleDbDataReader3.FieldCount).Text = "Missing Account Added"
                             adoCommand.CommandText = "INSERT INTO NL (ACCT,CC,ACCTName,TYPE,ACCTGP0,ACCTGP1,ACCTGP2,ACCTGP3,ACCTGP4,Sect) VALUES(?,?,?,?,?,?,?,?,?,?);"

@@ -252,10 +252,10 @@ Partial Public Class FrmImportTB
                         ' TB rows that still match no NL row are listed in the grid after the
                         ' added accounts.
                         If Match = 0 Then
-                            Rowcnt = Rowcnt + 1
                             For i = 0 To reader1.FieldCount - 1
                                 ss.ActiveSheet.Cells(Rowcnt, i).Text = reader1(i)
                             Next
+                            Rowcnt = Rowcnt + 1
                         End If
                         ToolStripProgressBar1.Value = ToolStripProgressBar1.Value + 1
 

@@ -25,7 +25,7 @@ Partial Public Class FrmImportTB
         If dt.Columns.IndexOf("Sect") = -1 Then
             Cnt = 1
         End If
-        dt.Dispose()
+        dt = New DataTable
         dtconExcel.Close()
 
         ' The loop below reads NLTemp, not the spreadsheet, so NLTemp must hold the sheet's rows
@@ -58,7 +58,7 @@ Partial Public Class FrmImportTB
             If drSYNC.HasRows Then
                 While drSYNC.Read
                     ' Rows with an empty account cell are skipped entirely and leave no grid row.
-                    If Not drSYNC(0) = Nothing Then
+                    If Not drSYNC(0) & "" = "" Then
                         ' The match is on ACCT plus CC. CC goes through LIKE, so wildcards in the
                         ' CC value widen the match. Having no match decides insert rather than
                         ' update.
@@ -73,12 +73,12 @@ Partial Public Class FrmImportTB
                             ' ("Other Creditors" if blank) and Gtyp carries TYPE ("BWC" if blank).
                             ' The Sect column itself gets Vartext, derived from TYPE.
                             If Cnt = 1 Then
-                                If drSYNC(3) = Nothing Then
+                                If drSYNC(3) & "" = "" Then
                                     Sect = "Other Creditors"
                                 Else
                                     Sect = drSYNC(3)
                                 End If
-                                If drSYNC(4) = Nothing Then
+                                If drSYNC(4) & "" = "" Then
                                     Gtyp = "BWC"
                                 Else
                                     Gtyp = drSYNC(4)
@@ -142,9 +142,9 @@ Partial Public Class FrmImportTB
                                 comCoA.Parameters.Clear()
                                 comCoA.Parameters.AddWithValue("@ACCT", Trim(drSYNC(0)))
                                 comCoA.Parameters.AddWithValue("@CC", drSYNC(2).ToString())
-                                comCoA.Parameters.AddWithValue("@TYPE", Gtyp)
+                                comCoA.Parameters.AddWithValue("@TYPE", drSYNC(4).ToString())
                                 comCoA.Parameters.AddWithValue("@ACCTName", Strings.Left(Replace(drSYNC(1), "'", ""), fs))
-                                comCoA.Parameters.AddWithValue("@ACCTGP0", Sect)
+                                comCoA.Parameters.AddWithValue("@ACCTGP0", drSYNC(3).ToString())
                                 ' With a Sect column present, the Sect value is copied from the
                                 ' sheet (index 5) instead of being derived from TYPE.
                                 comCoA.Parameters.AddWithValue("@Sect", drSYNC(5).ToString())

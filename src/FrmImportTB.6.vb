@@ -203,7 +203,7 @@ Partial Public Class FrmImportTB
                     Do While Dbread.Read()
                         If Microsoft.VisualBasic.Left(Dbread(3), 1) = "E" Or Microsoft.VisualBasic.Left(Dbread(3), 1) = "B" Then
                             For i = 0 To 9
-                                .Cells(Rowcnt, i).Text = Dbread(i)
+                                .Cells(Rowcnt, i).Text = Dbread(i) & ""
                             Next
                             For i = 10 To 21
                                 ' For E and B types the stored months are running balances, so
@@ -218,7 +218,7 @@ Partial Public Class FrmImportTB
                             End If
                         Else
                             For i = 0 To 21
-                                .Cells(Rowcnt, i).Text = Dbread(i)
+                                .Cells(Rowcnt, i).Text = Dbread(i) & ""
                             Next
                             ' Rows whose type does not start with E or B keep their months as
                             ' stored and always export a BF of 0.

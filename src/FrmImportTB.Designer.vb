@@ -76,6 +76,7 @@ Partial Class FrmImportTB
         Me.ToolStripButton1.Text = "Get File"
         Me.ToolStripTextBox1.Name = "ToolStripTextBox1"
         Me.ToolStripTextBox1.Size = New System.Drawing.Size(250, 25)
+        Me.ToolStripTextBox1.Control.MinimumSize = Me.ToolStripTextBox1.Size
         Me.ToolStripComboBox1.Name = "ToolStripComboBox1"
         Me.ToolStripComboBox1.Size = New System.Drawing.Size(90, 25)
         Me.ToolStripButton2.Name = "ToolStripButton2"

@@ -79,8 +79,8 @@ Partial Class FrmNLAcct
         Me.ToolStrip1.Text = "ToolStrip1"
         Me.ToolStripLabel1.Text = "Acct:"
         Me.ToolStripTextBox1.Name = "ToolStripTextBox1"
-        Me.ToolStripTextBox1.ReadOnly = True
         Me.ToolStripTextBox1.Size = New System.Drawing.Size(70, 25)
+        Me.ToolStripTextBox1.Control.MinimumSize = Me.ToolStripTextBox1.Size
         Me.ToolStripLabel5.Name = "ToolStripLabel5"
         Me.ToolStripLabel2.Text = "Spread:"
         Me.ToolStripComboBox2.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
@@ -97,11 +97,13 @@ Partial Class FrmNLAcct
         Me.ToolStripLabel8.Text = "% Base:"
         Me.ToolStripTextBox2.Name = "ToolStripTextBox2"
         Me.ToolStripTextBox2.Size = New System.Drawing.Size(90, 25)
+        Me.ToolStripTextBox2.Control.MinimumSize = Me.ToolStripTextBox2.Size
         Me.ToolStripButton2.Name = "ToolStripButton2"
         Me.ToolStripButton2.Text = "..."
         Me.ToolStripLabel3.Text = "Linked:"
         Me.ToolStripTextBox4.Name = "ToolStripTextBox4"
         Me.ToolStripTextBox4.Size = New System.Drawing.Size(70, 25)
+        Me.ToolStripTextBox4.Control.MinimumSize = Me.ToolStripTextBox4.Size
         Me.ToolStripButton3.Name = "ToolStripButton3"
         Me.ToolStripButton3.Text = "Link"
         Me.ToolStripButton5.Name = "ToolStripButton5"
@@ -113,6 +115,7 @@ Partial Class FrmNLAcct
         Me.ToolStripLabel6.Text = "Notes:"
         Me.ToolStripTextBox6.Name = "ToolStripTextBox6"
         Me.ToolStripTextBox6.Size = New System.Drawing.Size(150, 25)
+        Me.ToolStripTextBox6.Control.MinimumSize = Me.ToolStripTextBox6.Size
         Me.ToolStripButton4.Name = "ToolStripButton4"
         Me.ToolStripButton4.Text = "Save && Back"
         '

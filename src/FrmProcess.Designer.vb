@@ -175,6 +175,7 @@ Partial Class FrmProcess
         Me.ToolStripTextBox1.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox1.Name = "ToolStripTextBox1"
         Me.ToolStripTextBox1.Size = New System.Drawing.Size(100, 25)
+        Me.ToolStripTextBox1.Control.MinimumSize = Me.ToolStripTextBox1.Size
         '
         'ToolStripLabel1
         '
@@ -187,6 +188,7 @@ Partial Class FrmProcess
         Me.ToolStripTextBox2.Font = New System.Drawing.Font("Segoe UI", 9.0!)
         Me.ToolStripTextBox2.Name = "ToolStripTextBox2"
         Me.ToolStripTextBox2.Size = New System.Drawing.Size(100, 25)
+        Me.ToolStripTextBox2.Control.MinimumSize = Me.ToolStripTextBox2.Size
         '
         'ss
         '

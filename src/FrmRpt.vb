@@ -193,7 +193,7 @@ SkipLoop:
             ss.ActiveSheet.Cells(3, 2).Text = "SchB"
             ss.ActiveSheet.Cells(4, 1).Text = "Fundsflow"
             ss.ActiveSheet.Cells(4, 2).Text = "SchC"
-            ss.ActiveSheet.Cells(5, 1).Text = "Statutory Balance Sheet by Period"
+            ss.ActiveSheet.Cells(5, 1).Text = "Statutory P&L Account by Period"
             ss.ActiveSheet.Cells(5, 2).Text = "SchD"
             ss.ActiveSheet.Cells(6, 1).Text = "Management Format P&L Account"
             ss.ActiveSheet.Cells(6, 2).Text = "SchE"
@@ -203,7 +203,7 @@ SkipLoop:
 
             ss.ActiveSheetIndex = 1
             HeadingsMgtAccs()
-            ss.ActiveSheet.ColumnHeader.Cells(2, 1).Text = "MANAGEMENT ACCOUNTS BALANCE SHEET"
+            ss.ActiveSheet.ColumnHeader.Cells(2, 1).Text = "MANAGEMENT ACCOUNTS P&L ACCOUNT"
             ss.ActiveSheet.ColumnHeader.Cells(2, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Bold)
 
             fld = "Sum(CYFCT_" & Period & ") AS [PER-ACT], Sum(CYBUD_" & Period & ") AS [PER-BUD], Sum(LYACT_" & Period & ") AS [PER-LY], Sum(" & CYFCTYTD & ") AS [YTD-ACT], Sum(" & CYBUDYTD & ") AS [YTD-BUD], Sum(" & LYACTYTD & ") AS [YTD-LY], Sum(" & CYFCTTOT & ") AS [YR-ACT], Sum(" & CYBUDTOT & ") AS [YR-BUD], Sum(" & LYACTTOT & ") AS [YR-LY]"
@@ -211,7 +211,7 @@ SkipLoop:
             ss.ActiveSheet.SheetName = "SchA"
             ss.ActiveSheetIndex = 2
             HeadingsMgtAccs()
-            ss.ActiveSheet.ColumnHeader.Cells(2, 1).Text = "MANAGEMENT ACCOUNTS P&L ACCOUNT"
+            ss.ActiveSheet.ColumnHeader.Cells(2, 1).Text = "MANAGEMENT ACCOUNTS BALANCE SHEET"
             ss.ActiveSheet.ColumnHeader.Cells(2, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Bold)
             fld = "Sum(CYFCT_" & Period & ") AS [PER-ACT], Sum(CYBUD_" & Period & ") AS [PER-BUD], Sum(LYACT_" & Period & ") AS [PER-LY], Sum(CYFCT_" & Period & ") AS [YTD-ACT], Sum(CYBUD_" & Period & ") AS [YTD-BUD], Sum(LYACT_" & Period & ") AS [YTD-LY], Sum(CYFCT_12) AS [YR-ACT], Sum(CYBUD_12) AS [YR-BUD], Sum(LYACT_12) AS [YR-LY]"
             BSStatFormat(ss, fld, 0)
@@ -398,7 +398,7 @@ SkipLoop:
             ElseIf ToolStripComboBox1.Text = "FCT8" Then
                 bfTS = "FCT7"
                 cfTS = "FCT9"
-                zPer = 7
+                zPer = 8
                 z = 253
                 For i = 1 To 12
                     ss.ActiveSheet.ColumnHeader.Cells(2, i + 4).Text = Periods(i + 84)
@@ -409,7 +409,7 @@ SkipLoop:
             ElseIf ToolStripComboBox1.Text = "FCT9" Then
                 bfTS = "FCT8"
                 cfTS = "FCT10"
-                zPer = 7
+                zPer = 9
                 z = 289
                 For i = 1 To 12
                     ss.ActiveSheet.ColumnHeader.Cells(2, i + 4).Text = Periods(i + 96)
@@ -420,7 +420,7 @@ SkipLoop:
             ElseIf ToolStripComboBox1.Text = "FCT10" Then
                 bfTS = "FCT9"
                 cfTS = "FCT10"
-                zPer = 7
+                zPer = 10
                 z = 325
                 For i = 1 To 12
                     ss.ActiveSheet.ColumnHeader.Cells(2, i + 4).Text = Periods(i + 108)
@@ -696,7 +696,7 @@ SkipLoop:
                     End If
                     For j = 1 To 12
                         If Not IsDBNull(ActDR(2)) And ActDR(2) <> 0 Then
-                            DDays(j) = Int(Mid(ActDR(2), 3 * j + z, 3))
+                            DDays(j) = Int(Mid(ActDR(2), 3 * (j - 1) + z, 3))
                         Else
                             DDays(j) = 0
                         End If

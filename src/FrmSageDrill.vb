@@ -95,12 +95,12 @@ Public Class FrmSageDrill
             ConvertMnthtoMnthno(Strings.Left(Main.Periods(ToolStripComboBox1.Text), 3))
         End If
         If ToolStripComboBox1.Text = "ALL" Then
-            ' For example, Periods(1)="Apr 2023" and Periods(12)="Mar 2024" give 2023-4-01 to
-            ' 2024-3-31, with no zero padding.
-            SQL = "Select AUDIT_JOURNAL.TRAN_NUMBER, AUDIT_JOURNAL.TYPE, AUDIT_JOURNAL.DATE, AUDIT_JOURNAL.ACCOUNT_REF, AUDIT_JOURNAL.NOMINAL_CODE, AUDIT_JOURNAL.BANK_CODE, AUDIT_JOURNAL.INV_REF, AUDIT_JOURNAL.USER_NAME, AUDIT_JOURNAL.DETAILS, AUDIT_JOURNAL.AMOUNT FROM AUDIT_JOURNAL WHERE (AUDIT_JOURNAL.NOMINAL_CODE='" & Replace(Main.Acc, "'", "''") & "') AND (AUDIT_JOURNAL.DATE>={d '" & Year1 & "-" & Month1 & "-01'}) AND (AUDIT_JOURNAL.DATE<={d '" & Year2 & "-" & Month2 & "-" & Date.DaysInMonth(Year2, Month2) & "'});"
+            ' For example, Periods(1)="Apr 2023" and Periods(12)="Mar 2024" give 2023-04-01 to
+            ' 2024-03-31.
+            SQL = "Select AUDIT_JOURNAL.TRAN_NUMBER, AUDIT_JOURNAL.TYPE, AUDIT_JOURNAL.DATE, AUDIT_JOURNAL.ACCOUNT_REF, AUDIT_JOURNAL.NOMINAL_CODE, AUDIT_JOURNAL.BANK_CODE, AUDIT_JOURNAL.INV_REF, AUDIT_JOURNAL.USER_NAME, AUDIT_JOURNAL.DETAILS, AUDIT_JOURNAL.AMOUNT FROM AUDIT_JOURNAL WHERE (AUDIT_JOURNAL.NOMINAL_CODE='" & Replace(Main.Acc, "'", "''") & "') AND (AUDIT_JOURNAL.DATE>={d '" & Year1 & "-" & Format(Month1, "00") & "-01'}) AND (AUDIT_JOURNAL.DATE<={d '" & Year2 & "-" & Format(Month2, "00") & "-" & Date.DaysInMonth(Year2, Month2) & "'});"
             ToolStripLabel8.Text = "From " & Year1 & "-" & Month1 & "-01 to " & Year2 & "-" & Month2 & "-" & Date.DaysInMonth(Year2, Month2)
         Else
-            SQL = "Select AUDIT_JOURNAL.TRAN_NUMBER, AUDIT_JOURNAL.TYPE, AUDIT_JOURNAL.DATE, AUDIT_JOURNAL.ACCOUNT_REF, AUDIT_JOURNAL.NOMINAL_CODE, AUDIT_JOURNAL.BANK_CODE, AUDIT_JOURNAL.INV_REF, AUDIT_JOURNAL.USER_NAME, AUDIT_JOURNAL.DETAILS, AUDIT_JOURNAL.AMOUNT FROM AUDIT_JOURNAL WHERE (AUDIT_JOURNAL.NOMINAL_CODE='" & Replace(Main.Acc, "'", "''") & "') AND (AUDIT_JOURNAL.DATE>={d '" & Year1 & "-" & Mnthno & "-01'}) AND (AUDIT_JOURNAL.DATE<={d '" & Year1 & "-" & Mnthno & "-" & Date.DaysInMonth(Year1, Mnthno) & "'});"
+            SQL = "Select AUDIT_JOURNAL.TRAN_NUMBER, AUDIT_JOURNAL.TYPE, AUDIT_JOURNAL.DATE, AUDIT_JOURNAL.ACCOUNT_REF, AUDIT_JOURNAL.NOMINAL_CODE, AUDIT_JOURNAL.BANK_CODE, AUDIT_JOURNAL.INV_REF, AUDIT_JOURNAL.USER_NAME, AUDIT_JOURNAL.DETAILS, AUDIT_JOURNAL.AMOUNT FROM AUDIT_JOURNAL WHERE (AUDIT_JOURNAL.NOMINAL_CODE='" & Replace(Main.Acc, "'", "''") & "') AND (AUDIT_JOURNAL.DATE>={d '" & Year1 & "-" & Format(Mnthno, "00") & "-01'}) AND (AUDIT_JOURNAL.DATE<={d '" & Year1 & "-" & Format(Mnthno, "00") & "-" & Date.DaysInMonth(Year1, Mnthno) & "'});"
             ToolStripLabel8.Text = "From " & Year1 & "-" & Mnthno & "-01 to " & Year1 & "-" & Mnthno & "-" & Date.DaysInMonth(Year1, Mnthno)
         End If
         Using conn As OdbcConnection = New OdbcConnection(ODBCString)

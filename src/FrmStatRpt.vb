@@ -233,16 +233,16 @@ Public Class FrmStatRpt
                 TempStatPL()
                 ' The rebuilt layout is saved to the file it was opened from, so the next open
                 ' reads it.
-                SS.SaveExcel(Main.ProPath & "\Custom\" & Replace(Main.Dbsource, ".mdb", "") & "\" & Main.File1, ExcelSaveFlags.NoFormulas)
+                SS.SaveExcel(Main.ProPath & "\Custom\" & Replace(Main.Dbsource, ".mdb", "") & "\" & Main.File1, ExcelSaveFlags.NoFlagsSet)
             ElseIf Main.Action1 = "MgtAcctPL" Then
                 TempMgtAcctPL()
-                SS.SaveExcel(Main.ProPath & "\Custom\" & Replace(Main.Dbsource, ".mdb", "") & "\" & Main.File1, ExcelSaveFlags.NoFormulas)
+                SS.SaveExcel(Main.ProPath & "\Custom\" & Replace(Main.Dbsource, ".mdb", "") & "\" & Main.File1, ExcelSaveFlags.NoFlagsSet)
             ElseIf Main.Action1 = "SalesForecast" Then
                 TempSalesForecast()
-                SS.SaveExcel(Main.ProPath & "\Custom\" & Replace(Main.Dbsource, ".mdb", "") & "\" & Main.File1, ExcelSaveFlags.NoFormulas)
+                SS.SaveExcel(Main.ProPath & "\Custom\" & Replace(Main.Dbsource, ".mdb", "") & "\" & Main.File1, ExcelSaveFlags.NoFlagsSet)
             ElseIf Main.Action1 = "OverheadForecast" Then
                 TempOverheadForecast()
-                SS.SaveExcel(Main.ProPath & "\Custom\" & Replace(Main.Dbsource, ".mdb", "") & "\" & Main.File1, ExcelSaveFlags.NoFormulas)
+                SS.SaveExcel(Main.ProPath & "\Custom\" & Replace(Main.Dbsource, ".mdb", "") & "\" & Main.File1, ExcelSaveFlags.NoFlagsSet)
             End If
 
             ' EXPAND in cell (2,1), and the custom P&L and variance reports, use the other refresh
@@ -1073,9 +1073,9 @@ Public Class FrmStatRpt
                 Main.bfTS = "FYFCT"
                 testTS = "FCT5"
             Else
-                ' fp is the last digit of TS. Example: FCT5 gives fp 5, z 145, bfTS FCT4 and
-                ' testTS FCT6.
-                fp = CInt(Strings.Right(Main.TS, 1))
+                ' fp is the year number after FCT. Example: FCT5 gives fp 5, z 145, bfTS FCT4
+                ' and testTS FCT6.
+                fp = CInt(Mid(Main.TS, 4))
                 z = 36 * (fp - 1) + 1
                 npy = fp - 1
                 Main.bfTS = "FCT" & fp - 1
@@ -1265,7 +1265,7 @@ Public Class FrmStatRpt
                 Main.bfTS = "FYFCT"
                 testTS = "FCT5"
             Else
-                fp = CInt(Strings.Right(Main.TS, 1))
+                fp = CInt(Mid(Main.TS, 4))
                 z = 36 * (fp - 1) + 1
                 npy = fp - 1
                 Main.bfTS = "FCT" & fp - 1
@@ -1454,9 +1454,10 @@ Public Class FrmStatRpt
             Main.bfTS = "NYFCT"
         ElseIf Main.TS = "FCT4" Then
             Main.bfTS = "FYFCT"
+        ElseIf Strings.Left(Main.TS, 3) = "FCT" Then
+            Main.bfTS = "FCT" & CInt(Mid(Main.TS, 4)) - 1
         Else
-            Dim fp As Integer = CInt(Strings.Right(Main.TS, 1))
-            Main.bfTS = "FCT" & fp - 1
+            Main.bfTS = If(Main.TS = "LYACT", "PYACT", "LYACT")
         End If
         SS.ActiveSheet.Cells(CInt(XLSLAST + 1), 7).Font = New Font("MS Sans Serif", 10, FontStyle.Bold)
         SS.ActiveSheet.Cells(CInt(XLSLAST + 1), 7).Text = "Breakdown of Other Debtor/Creditor Movements:"
@@ -1482,7 +1483,7 @@ Public Class FrmStatRpt
         SS.ActiveSheet.Cells(CInt(XLSLAST + 1), 8, Rowcnt + 1, 20).CellType = dbct
         SS.ActiveSheet.ReferenceStyle = Model.ReferenceStyle.R1C1
         For i = 0 To 12
-            SS.ActiveSheet.Cells(Rowcnt, i + 8).Formula = "sum(R[-2]C:R[-" & CStr(Rowcnt - XLSLAST) & "]C)"
+            SS.ActiveSheet.Cells(Rowcnt, i + 8).Formula = "sum(R[-1]C:R[-" & CStr(Rowcnt - XLSLAST - 1) & "]C)"
         Next
         SS.ActiveSheet.Cells(Rowcnt + 1, 7).Text = "Movement in Other Debtor/Creditor Balances"
         For i = 1 To 12
@@ -1494,8 +1495,8 @@ Public Class FrmStatRpt
         SS.ActiveSheet.Rows.Count = Rowcnt + 2
     End Sub
     Public Sub CFDetail()
-        ' No breakdown is built for CYBUD, LYACT or PYACT.
-        If Not (Main.TS = "CYBUD" Or Main.TS = "LYACT" Or Main.TS = "PYACT") Then
+        ' No breakdown is built for CYBUD, CYBUD2, LYACT or PYACT.
+        If Not (Strings.Left(Main.TS, 3) = "CYB" Or Main.TS = "LYACT" Or Main.TS = "PYACT") Then
             ' TradeDebtors sets zRow for TradeCreditors, so this order is required.
             TradeDebtors()
             TradeCreditors()

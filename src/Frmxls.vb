@@ -87,6 +87,7 @@ Public Class Frmxls
             Action1 = ToolStripComboBox1.Text
             OpenExcelss()
         Else
+            Action1 = ToolStripComboBox1.Text
             FrmCloseMgt()
             Rptsect = "Openxls"
             FrmOpenMgt(FrmStatRpt)
@@ -107,6 +108,7 @@ Public Class Frmxls
             Action1 = ToolStripComboBox1.Text
             OpenExcelss()
         Else
+            Action1 = ToolStripComboBox1.Text
             FrmCloseMgt()
             Rptsect = "Openxls"
             FrmOpenMgt(FrmStatRpt)
@@ -201,6 +203,7 @@ Public Class Frmxls
             Action1 = ToolStripComboBox1.Text
             File1 = ToolStripTextBox1.Text & ".xlsx"
             FrmCloseMgt()
+            Rptsect = "Openxls"
             FrmOpenMgt(FrmStatRpt)
         End If
     End Sub

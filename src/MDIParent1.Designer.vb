@@ -584,6 +584,7 @@ Partial Class MDIParent1
         Me.ToolStripTextBox1.Font = New System.Drawing.Font("Segoe UI", 9!)
         Me.ToolStripTextBox1.Name = "ToolStripTextBox1"
         Me.ToolStripTextBox1.Size = New System.Drawing.Size(150, 23)
+        Me.ToolStripTextBox1.Control.MinimumSize = Me.ToolStripTextBox1.Size
         '
         'ToolStrip
         '

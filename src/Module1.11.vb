@@ -215,7 +215,7 @@ Partial Module Module1
                     ss.ActiveSheet.Columns(11).Width = 50
 
                     ss.ActiveSheet.Cells(Rowcnt, 11).CellType = dbct
-                    ss.ActiveSheet.Cells(Rowcnt, 11).Text = rdr(12) 'brought forward cell value
+                    ss.ActiveSheet.Cells(Rowcnt, 11).Text = rdr(11) 'brought forward cell value
                     ss.ActiveSheet.Cells(Rowcnt, 11).border = bordtopbottom
                     ' Column i+11 reads field i+11, so month 1 is column 12 and field 12, matching
                     ' the addition and disposal months above it.

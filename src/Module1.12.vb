@@ -202,8 +202,8 @@ Partial Module Module1
                         If Not IsDBNull(sdr.Item(i)) Then
                             ss.ActiveSheet.Cells(Rowcnt, i).CellType = dbct
                             ss.ActiveSheet.Cells(Rowcnt, i).border = bordtopbottom
-                            ' Balances are shown negated, while the BF in column 14 is written as
-                            ' stored. Null months leave the cell empty.
+                            ' Balances are shown negated, as is the BF in column 14. Null months
+                            ' leave the cell empty.
                             ss.ActiveSheet.Cells(Rowcnt, i).Text = -sdr.Item(i)
                         End If
                     Next
@@ -214,7 +214,7 @@ Partial Module Module1
                     ss.ActiveSheet.ColumnHeader.Cells(ss.ActiveSheet.ColumnHeader.RowCount - 1, 14).Text = "BF"
                     ss.ActiveSheet.Columns(11).Width = 50
                     ss.ActiveSheet.Cells(Rowcnt, 14).CellType = dbct
-                    ss.ActiveSheet.Cells(Rowcnt, 14).Text = sdr.Item(14)
+                    ss.ActiveSheet.Cells(Rowcnt, 14).Text = -sdr.Item(14)
                     ss.ActiveSheet.Cells(Rowcnt, 14).border = bordtopbottom
                     ' 14 + 12*ans puts a border on the twelfth month column of each year (26, 38,
                     ' ...), separating one year from the next.

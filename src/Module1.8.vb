@@ -31,6 +31,8 @@ Partial Module Module1
                 Next
                 Rowcnt = Rowcnt + 1
             End While
+            ' A type with no accounts still takes its row, so the subtotals' R[-n] offsets hold.
+            If Rowcnt = Line Then Rowcnt = Rowcnt + 1
         End Using
     End Sub
 End Module

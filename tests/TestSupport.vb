@@ -65,7 +65,8 @@ Public Module Ui
                 ' Mono's file dialog, once: the next Inputs entry is typed as the file name, then Save/Open.
                 f.Tag = "answered"
                 f.Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = If(Inputs.Count > 0, Inputs.Dequeue(), "")
-                f.Controls.OfType(Of Button).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                Dim ok = f.Controls.OfType(Of Button).First(Function(b) b.Text = "Save" OrElse b.Text = "Open")
+                f.BeginInvoke(CType(Sub() ok.PerformClick(), MethodInvoker))
             ElseIf box IsNot Nothing Then
                 box.Text = If(Inputs.Count > 0, Inputs.Dequeue(), "")
                 f.DialogResult = DialogResult.OK

@@ -90,8 +90,9 @@ Namespace FarPoint.Win.Spread.CellType
             End Get
         End Property
         Friend Shared Function Num(t As String, ByRef d As Double) As Boolean
-            Return Double.TryParse(t, NumberStyles.Number, CultureInfo.CurrentCulture, d) OrElse
-                   Double.TryParse(t, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, d)
+            ' NaN and Infinity (a division by zero shown as text) stay text, as a worksheet cannot hold them.
+            Return (Double.TryParse(t, NumberStyles.Number, CultureInfo.CurrentCulture, d) OrElse
+                   Double.TryParse(t, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, d)) AndAlso Not (Double.IsNaN(d) OrElse Double.IsInfinity(d))
         End Function
     End Class
 

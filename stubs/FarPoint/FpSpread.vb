@@ -603,7 +603,10 @@ Namespace FarPoint.Excel
         End Function
         Friend Function Load(fileName As String) As XLWorkbook
             Using fs As New IO.FileStream(Local(fileName), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                Return New XLWorkbook(fs)
+                Dim w As New XLWorkbook(fs)
+                ' Formulas saved with their values then follow the cells they read, as in Spread.
+                Try : w.RecalculateAllFormulas() : Catch : End Try
+                Return w
             End Using
         End Function
         Friend Sub Save(sheets As List(Of SheetView), fileName As String, flags As ExcelSaveFlags)

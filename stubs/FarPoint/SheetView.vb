@@ -166,7 +166,7 @@ Namespace FarPoint.Win.Spread
                 If String.IsNullOrEmpty(f) Then
                     x.Value = Blank.Value
                 ElseIf r1c1 Then
-                    x.FormulaR1C1 = f
+                    x.FormulaR1C1 = TopDown(f)
                 Else
                     x.FormulaA1 = f
                 End If
@@ -175,6 +175,19 @@ Namespace FarPoint.Win.Spread
             End Try
             Touch()
         End Sub
+
+        ' Spread takes ranges given bottom-up (R[-1]C:R[-5]C); the ClosedXML engine fails on them.
+        Private Shared Function TopDown(f As String) As String
+            Dim p = "(\[-?\d+\]|\d*)"
+            Dim n = Function(t As String) If(t = "", 0, CInt(t.Trim("["c, "]"c)))
+            Dim later = Function(a As String, b As String) (a = "" OrElse a.StartsWith("[")) = (b = "" OrElse b.StartsWith("[")) AndAlso n(a) > n(b)
+            Return Text.RegularExpressions.Regex.Replace(f, "(?<![A-Za-z])R" & p & "C" & p & ":R" & p & "C" & p,
+                Function(m)
+                    Dim g = Function(i As Integer) m.Groups(i).Value
+                    Dim rs = If(later(g(1), g(3)), {g(3), g(1)}, {g(1), g(3)}), cs = If(later(g(2), g(4)), {g(4), g(2)}, {g(2), g(4)})
+                    Return "R" & rs(0) & "C" & cs(0) & ":R" & rs(1) & "C" & cs(1)
+                End Function)
+        End Function
 
         ' Sizes in pixels; hidden rowInf and columns are 0 wide.
         Friend Function ColW(c As Integer) As Integer
@@ -395,6 +408,7 @@ Namespace FarPoint.Win.Spread
         Friend Sub Bind(w As XLWorkbook, ws As IXLWorksheet)
             Reset()
             wb = w : mws = ws : Loaded = True : SheetName = ws.Name
+            If w.ReferenceStyle = XLReferenceStyle.R1C1 Then ReferenceStyle = ReferenceStyle.R1C1
             Dim lr = ws.LastRowUsed(XLCellsUsedOptions.All), lc = ws.LastColumnUsed(XLCellsUsedOptions.All)
             nRows = If(lr Is Nothing, 0, lr.RowNumber) : nCols = If(lc Is Nothing, 0, lc.ColumnNumber)
             For c = 1 To nCols

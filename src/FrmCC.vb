@@ -5,6 +5,8 @@ Imports System.Data.OleDb
 ''' OleDbCommandBuilder. Add gives a blank row that Save inserts; Delete removes the row at once.
 ''' </summary>
 Public Class FrmCC
+    ' The table, its key column and the words of the messages; FrmUser edits Users the same way.
+    Protected Table As String = "CC", KeyCol As String = "CC", Noun As String = "CC", Saved As String = "Companies saved"
     Dim da As OleDbDataAdapter
     Dim dt As DataTable
     Dim i, r As Integer
@@ -16,7 +18,7 @@ Public Class FrmCC
 
     Private Sub List()
         dt = New DataTable
-        da = New OleDbDataAdapter("Select * from CC order by CC", strConnection)
+        da = New OleDbDataAdapter("Select * from " & Table & " order by " & KeyCol, strConnection)
         da.Fill(dt)
         ss.ActiveSheet.Rows.Count = 0
         ss.ActiveSheet.Rows.Count = dt.Rows.Count
@@ -37,7 +39,7 @@ Public Class FrmCC
     Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ToolStripButton1.Click
         Dim n As Integer = dt.Rows.Count
         For r = 0 To ss.ActiveSheet.Rows.Count - 1
-            If r >= n And ss.ActiveSheet.Cells(r, dt.Columns("CC").Ordinal).Text = "" Then Continue For
+            If r >= n And ss.ActiveSheet.Cells(r, dt.Columns(KeyCol).Ordinal).Text = "" Then Continue For
             Dim row As DataRow = If(r < n, dt.Rows(r), dt.NewRow)
             For i = 0 To dt.Columns.Count - 1
                 Vartext = ss.ActiveSheet.Cells(r, i).Text
@@ -56,7 +58,7 @@ Public Class FrmCC
         Dim cb As New OleDbCommandBuilder(da)
         da.Update(dt)
         List()
-        MsgBox("Companies saved")
+        MsgBox(Saved)
     End Sub
 
     Private Sub ToolStripButton2_Click(sender As Object, e As EventArgs) Handles ToolStripButton2.Click
@@ -66,7 +68,7 @@ Public Class FrmCC
     Private Sub ToolStripButton3_Click(sender As Object, e As EventArgs) Handles ToolStripButton3.Click
         r = ss.ActiveSheet.ActiveRowIndex
         If r < 0 Then Exit Sub
-        If MsgBox("Are you sure you want to delete CC " & ss.ActiveSheet.Cells(r, dt.Columns("CC").Ordinal).Text & "?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
+        If MsgBox("Are you sure you want to delete " & Noun & " " & ss.ActiveSheet.Cells(r, dt.Columns(KeyCol).Ordinal).Text & "?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
         If r < dt.Rows.Count Then
             dt.Rows(r).Delete()
             Dim cb As New OleDbCommandBuilder(da)

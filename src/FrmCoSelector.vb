@@ -79,7 +79,7 @@ Public Class FrmCoSelector
         End If
         MDIParent1.Show()
         Changeco = False
-        Dept = a("Dept") & ""
+        Dept = If(Register = "RegL", "ACCTGP1", a("Dept") & "")   ' a Light licence has department group 1 only (FrmProcess)
         MDIParent1.ToolStripDropDownButton2.DropDownItems.Clear()
         MDIParent1.ToolStripDropDownButton2.DropDownItems.Add("Main")
         For Each v As DataRow In Versions.Rows

@@ -52,4 +52,14 @@ Public Class StartTests
                End Sub)
         Assert.Equal(5L, CLng(Scalar(Company(dir), "SELECT Period FROM PER")))
     End Sub
+
+    <Fact>
+    Public Sub LightLicence_DepartmentsOpenOnGroupOne()
+        Dim dir = NewData("RegL", "Z")
+        Ui.Run(Sub()
+                   Start(dir)
+                   Window().DepartmentsToolStripMenuItem.PerformClick()
+                   Assert.Equal("ACCTGP1", MyProject.Forms.FrmProcess.ToolStripComboBox1.Text)
+               End Sub)
+    End Sub
 End Class

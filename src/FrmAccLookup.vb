@@ -137,9 +137,7 @@ Public Class FrmAccLookup
                 ss.ActiveSheet.Cells(0, 2).Text = CCTemp
             End If
             Rowcnt = 1
-            ' And binds tighter than Or, so CheckBox5 alone adds the %SALES and %EMP rows for any
-            ' caller. These fill rows 0 and 1 and overwrite any "None" row.
-            If Fm1 = "FrmNLAcct" And Meth = "%ACCT" Or FrmNLAcct.CheckBox5.Checked = True Then
+            If Fm1 = "FrmNLAcct" And (Meth = "%ACCT" Or FrmNLAcct.CheckBox5.Checked = True) Then
                 ss.ActiveSheet.Cells(0, 0).Text = "%SALES"
                 ss.ActiveSheet.Cells(0, 1).Text = "Use % of Sales"
                 ss.ActiveSheet.Cells(0, 2).Text = CCTemp

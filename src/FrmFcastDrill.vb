@@ -8,13 +8,9 @@ Public Class FrmFcastDrill
 
     Private Sub FrmFcastDrill_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If CC = Nothing Then CC = "______"
-        ' Agn is a condition on NL; a Type1 set by the caller narrows it to that TYPE.
-        Dim Where As String = If(Agn = Nothing, "CC like ?", "(" & Agn & ") and CC like ?")
-        If Type1 = "" Then
-            ListAccts(ss, Where, CC & "")
-        Else
-            ListAccts(ss, Where & " and TYPE = ?", CC & "", Type1)
-        End If
+        ' Agn is a condition on NL (TYPE = 'STA' from the menu). Type1 is not read: the editors set
+        ' it to the last account's TYPE before Save & back reopens this list.
+        ListAccts(ss, If(Agn = Nothing, "CC like ?", "(" & Agn & ") and CC like ?"), CC & "")
     End Sub
 
     ''' <summary>
@@ -25,6 +21,7 @@ Public Class FrmFcastDrill
         Dim r, i As Integer
         dbct.ShowSeparator = True
         dbct.DecimalPlaces = 0
+        btn.Text = "Drill"
         ss.ActiveSheet.Reset()
         ss.ActiveSheet.RowHeaderVisible = False
         ss.ActiveSheet.Columns.Count = Mnthsfwd + 7

@@ -96,8 +96,7 @@ Public Class MDIParent1
     Private Sub StatisticalAccountToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles StatisticalAccountToolStripMenuItem.Click
         FrmCloseMgt()
         Type1 = "STA"
-        ' Agn holds a condition fragment for FrmFcastDrill, and Type1 narrows the same screen to
-        ' STA accounts.
+        ' Agn holds the condition fragment that narrows FrmFcastDrill to STA accounts.
         Agn = "TYPE = 'STA'"
         FrmOpenMgt(FrmFcastDrill)
     End Sub

@@ -100,6 +100,7 @@ Partial Public Class FrmNLAcct
 
             ' cnt is the next month to get the full amount, stepping by 3. From month 1, Period2
             ' fills months 2, 5, 8, 11 and writes 0 elsewhere.
+            Do While cnt < nPer : cnt += 3 : Loop
             For IntA = nPer To Mnthsfwd
                 If IntA = cnt Then
                     cnt += 3
@@ -126,6 +127,7 @@ Partial Public Class FrmNLAcct
             End If
 
             ' Same scheme stepping by 6, e.g. Period3 fills months 3 and 9.
+            Do While cnt < nPer : cnt += 6 : Loop
             For IntA = nPer To Mnthsfwd
                 If IntA = cnt Then
                     cnt += 6

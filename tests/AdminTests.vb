@@ -16,12 +16,6 @@ Public Class AdminTests
         Return CLng(Scalar(Company(dir), "SELECT count(*) FROM " & sql))
     End Function
 
-    ' A user's edit of a grid cell: the text, then the grid's Change event.
-    Private Shared Sub Edit(ss As FpSpread, r As Integer, c As Integer, text As String)
-        ss.ActiveSheet.Cells(r, c).Text = text
-        Dim args = Activator.CreateInstance(GetType(ChangeEventArgs), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Object() {r, c}, Nothing)
-        CType(GetType(FpSpread).GetField("ChangeEvent", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(ss), [Delegate]).DynamicInvoke(ss, args)
-    End Sub
 
     <Fact>
     Public Sub VersionDropDown_ReopensTheActiveScreenOnThatVersion()

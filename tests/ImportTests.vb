@@ -18,12 +18,6 @@ Public Class ImportTests
         Return CStr(Scalar(Company(dir), "SELECT " & expr & " FROM NL WHERE ACCT=?", acct))
     End Function
 
-    ' A user's edit of a grid cell: the text, then the grid's Change event.
-    Private Shared Sub Edit(ss As FpSpread, r As Integer, c As Integer, text As String)
-        ss.ActiveSheet.Cells(r, c).Text = text
-        Dim args = Activator.CreateInstance(GetType(ChangeEventArgs), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Object() {r, c}, Nothing)
-        CType(GetType(FpSpread).GetField("ChangeEvent", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(ss), [Delegate]).DynamicInvoke(ss, args)
-    End Sub
 
     ' Sage 50's DSN SageLine50v23: a SQLite file reached through unixODBC's SQLite driver, the DSN defined in <dir>/odbc.ini
     ' (ODBCINI). Rows "NOMINAL_CODE|DATE|AMOUNT|DETAILS" go to AUDIT_JOURNAL; DETAILS also names the code in NOMINAL_LEDGER.

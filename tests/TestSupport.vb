@@ -169,3 +169,24 @@ Public Module TestProgram
         Return MyProject.Forms.MDIParent1
     End Function
 End Module
+
+''' <summary>A user's actions on a FarPoint grid.</summary>
+Public Module Grid
+    ''' <summary>A user's edit of a grid cell: the text, then the grid's Change event.</summary>
+    Public Sub Edit(ss As FarPoint.Win.Spread.FpSpread, r As Integer, c As Integer, text As String)
+        ss.ActiveSheet.Cells(r, c).Text = text
+        Raise(ss, "ChangeEvent", "FarPoint.Win.Spread.ChangeEventArgs", r, c)
+    End Sub
+
+    ''' <summary>A click on the button cell at row r: the grid's ButtonClicked handlers run on that active row.</summary>
+    Public Sub PressButtonCell(ss As FarPoint.Win.Spread.FpSpread, r As Integer)
+        ss.ActiveSheet.ActiveRowIndex = r
+        Raise(ss, "ButtonClickedEvent", "FarPoint.Win.Spread.EditorNotifyEventArgs", r, 0)
+    End Sub
+
+    Private Sub Raise(ss As FarPoint.Win.Spread.FpSpread, ev As String, argType As String, r As Integer, c As Integer)
+        Dim f = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim args = Activator.CreateInstance(ss.GetType().Assembly.GetType(argType), f, Nothing, New Object() {r, c}, Nothing)
+        CType(GetType(FarPoint.Win.Spread.FpSpread).GetField(ev, f).GetValue(ss), [Delegate]).DynamicInvoke(ss, args)
+    End Sub
+End Module

@@ -317,8 +317,8 @@ Public Class FrmDE
             ss.ActiveSheet.Cells(0, 0, ss.ActiveSheet.Rows.Count - 1, 7).Locked = True
             ss.ActiveSheet.Cells(0, 6, RowCnt, 12).CellType = dbct
             ss.ActiveSheet.Cells(RowCnt, 2).Text = "Total"
-            ' The save loops run to RowCnt inclusive, so they also process the Total row. This
-            ' gives Int() a number to parse in its Ref cell.
+            ' The save loops stop before the Total row: the selection total (ss_SelectionChanged)
+            ' is written into its Ref cell.
             ss.ActiveSheet.Cells(RowCnt, 0).Text = 99999
             ss.ActiveSheet.Rows(RowCnt).Locked = True
             ss.ActiveSheet.Rows(RowCnt).Font = New Font("MS Sans Serif", 10, FontStyle.Bold)
@@ -559,7 +559,7 @@ Public Class FrmDE
                     Conn.Open()
                     Dim cmd As OleDbCommand = New OleDbCommand
                     cmd.Connection = Conn
-                    For i = 0 To RowCnt
+                    For i = 0 To RowCnt - 1
                         Impdr = CDbl(ss.ActiveSheet.Cells(i, 6).Text)
                         Impcr = CDbl(ss.ActiveSheet.Cells(i, 7).Text)
                         Ref = Int(ss.ActiveSheet.Cells(i, 0).Text)
@@ -601,7 +601,7 @@ Public Class FrmDE
                     Conn.Open()
                     Dim cmd As OleDbCommand = New OleDbCommand()
                     cmd.Connection = Conn
-                    For i = 0 To RowCnt
+                    For i = 0 To RowCnt - 1
                         Adjdr = CDbl(ss.ActiveSheet.Cells(i, 8).Text)
                         Adjcr = CDbl(ss.ActiveSheet.Cells(i, 9).Text)
                         Ref = Int(ss.ActiveSheet.Cells(i, 0).Text)

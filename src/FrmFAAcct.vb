@@ -4,7 +4,7 @@ Imports System.IO
 
 Public Class FrmFAAcct
     Dim i, j, x As Integer
-    Dim AccumAcc, DepAcc, Vartext As String
+    Dim DepAcc, Vartext As String
     Dim VarAdd, VarDis As Integer
     Dim Inv(Mnthsfwd) As String
     Dim ndis, nadd, nFDA, ndisdep, SQL As String
@@ -616,8 +616,8 @@ Public Class FrmFAAcct
                     XL.Range("NL")(18, i + 35) = Periods(i + 12)
                     XL.Range("NL")(18, i + 47) = Periods(i + 24)
                     XL.Range("NL")(18, i + 59) = Periods(i + 36)
-                    XL.Range("NL")(18, i + 61) = Periods(i + 48)
-                    XL.Range("NL")(18, i + 77) = Periods(i + 60)
+                    XL.Range("NL")(18, i + 71) = Periods(i + 48)
+                    XL.Range("NL")(18, i + 83) = Periods(i + 60)
                 Next
                 xWb.Save()
                 xWb.Close()

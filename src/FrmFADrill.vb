@@ -279,7 +279,7 @@ Public Class FrmFADrill
         FrmFAAcct.MdiParent = MDIParent1
         FrmFAAcct.Show()
         FrmFAAcct.ToolStripTextBox1.Text = Acc
-        FrmFAAcct.ToolStripTextBox3.Text = AcctDesc
+        FrmFAAcct.ToolStripLabel2.Text = AcctDesc
         Me.Close()
     End Sub
 

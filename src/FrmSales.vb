@@ -597,7 +597,7 @@ Public Class FrmSales
             Else
                 Using strCon As New OleDbConnection(Main.strConnection)
                     strCon.Open()
-                    Dim myvalue(73) As Object
+                    Dim myvalue(120) As Object
                     SQL = "Select ACCT,ACCTname,TYPE from NL WHERE " &
                     "CC like ? and CCName <> '0' and CCname <> 'ENTERRATE' and left(Type,3)='INC' and (Meth1='ENTER' or Meth1='LINK') Order by TYPE"
                     Dim strCom As New OleDbCommand(SQL, strCon)
@@ -886,7 +886,7 @@ Public Class FrmSales
         ss.ActiveSheet.Protect = False
         Try
             ' OOXML produces an .xlsx file, which the ACE "Excel 12.0 Xml" import can read.
-            ss.SaveExcel(xlFile, FarPoint.Excel.ExcelSaveFlags.UseOOXMLFormat + FarPoint.Excel.ExcelSaveFlags.SaveAsViewed)
+            ss.SaveExcel(xlFile, FarPoint.Excel.ExcelSaveFlags.UseOOXMLFormat + FarPoint.Excel.ExcelSaveFlags.SaveAsViewed + FarPoint.Excel.ExcelSaveFlags.SaveCustomColumnHeaders)
         Catch ex As Exception
             ' Any save error lands here, not only a file held open in Excel, and the file is still
             ' opened afterwards.
@@ -904,7 +904,7 @@ Public Class FrmSales
         If Not Main.ChangeData Then
             MsgBox("User rights do not allow you to import records")
         Else
-            If MsgBox("Do you wish to import employees from " & Main.ProPath & "\Import\sales.xlsx?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            If MsgBox("Do you wish to import sales from " & Main.ProPath & "\Import\sales.xlsx?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 Try
                     ' HDR=YES makes the first sheet row the header row, so data starts at the
                     ' first grid row. Columns are then read by position, matching the grid: 0 Ref,
@@ -1019,8 +1019,8 @@ Public Class FrmSales
         Main.FrmOpenMgt(FrmRpt)
     End Sub
     ''' <summary>
-    ''' Sets Main.CC and ADJCC, refills the second combo from the NL department values, then refills
-    ''' the product list and redraws.
+    ''' Sets Main.CC and ADJCC (and DeptFilter for a department user), then refills the product list
+    ''' and redraws.
     ''' </summary>
     Private Sub ToolStripComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
         If Not Loading Then
@@ -1034,7 +1034,6 @@ Public Class FrmSales
             End If
             Using strCon As New OleDbConnection(Main.strConnection)
                 strCon.Open()
-                ToolStripComboBox2.Items.Clear()
                 If Main.UserDept = Nothing Then
                     ' Main.Dept is a column name, so it goes into the SQL text in brackets; only
                     ' the CC or department value is passed as a parameter.
@@ -1051,12 +1050,6 @@ Public Class FrmSales
                 End If
                 Dim reader As OleDbDataReader
                 reader = strCom.ExecuteReader
-                While reader.Read()
-                    ToolStripComboBox2.Items.Add(reader(0))
-                End While
-                ' Throws if the query returned no rows. Because Loading is False, this selection
-                ' also runs the second combo's handler, which calls List.
-                ToolStripComboBox2.SelectedIndex = 0
                 reader.Close()
                 strCon.Close()
             End Using

@@ -309,7 +309,7 @@ Partial Module Recalc
 
                     Else
                         BegBalBf = BegBal(i - 2)
-                        CumDepBf = CumDep(i - 2)
+                        CumDepBf = CumDep(i - 1)
 
                     End If
 

@@ -81,19 +81,12 @@ Public Class FrmFcastDrill
         End If
     End Sub
 
-    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ToolStripButton1.Click
+    ''' <summary>Sage Drill (button 1) and Dims Drill (button 2) for the chosen account.</summary>
+    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ToolStripButton1.Click, ToolStripButton2.Click
         If ss.ActiveSheet.Rows.Count = 0 Then Exit Sub
         Acc = ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 1).Text
         CCTemp = ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 3).Text
         FrmCloseMgt()
-        FrmOpenMgt(FrmSageDrill)
-    End Sub
-
-    Private Sub ToolStripButton2_Click(sender As Object, e As EventArgs) Handles ToolStripButton2.Click
-        If ss.ActiveSheet.Rows.Count = 0 Then Exit Sub
-        Acc = ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 1).Text
-        CCTemp = ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 3).Text
-        FrmCloseMgt()
-        FrmOpenMgt(FrmDimDrill)
+        FrmOpenMgt(If(sender Is ToolStripButton1, CType(FrmSageDrill, Form), FrmDimDrill))
     End Sub
 End Class

@@ -1032,27 +1032,9 @@ Public Class FrmSales
             Else
                 Main.ADJCC = False
             End If
-            Using strCon As New OleDbConnection(Main.strConnection)
-                strCon.Open()
-                If Main.UserDept = Nothing Then
-                    ' Main.Dept is a column name, so it goes into the SQL text in brackets; only
-                    ' the CC or department value is passed as a parameter.
-                    SQL = "Select DISTINCT [" & Main.Dept & "] FROM [NL] WHERE ([CC] Like ?)"
-                Else
-                    SQL = "SELECT DISTINCT [" & Main.Dept & "] FROM [NL] WHERE ([" & Main.Dept & "] LIKE ?)"
-                    Main.DeptFilter = "and " & Main.Dept & " Like '" & Main.UserDept & "'"
-                End If
-                Dim strCom As New OleDbCommand(SQL, strCon)
-                If Main.UserDept = Nothing Then
-                    strCom.Parameters.AddWithValue("@CC", Main.CC)
-                Else
-                    strCom.Parameters.AddWithValue("@Dept", Main.UserDept)
-                End If
-                Dim reader As OleDbDataReader
-                reader = strCom.ExecuteReader
-                reader.Close()
-                strCon.Close()
-            End Using
+            If Main.UserDept <> Nothing Then
+                Main.DeptFilter = "and " & Main.Dept & " Like '" & Main.UserDept & "'"
+            End If
             ' FillProdDropdown resets the product filter to All before the final List.
             FillProdDropdown()
             List()

@@ -28,14 +28,11 @@ Public Class FrmCoSelector
     Public Sub OpenCompany()
         strConnection = "PROVIDER=" & Provider & ";DATA SOURCE=" & ProPath & "\dbase\" & Dbsource & ";Jet OLEDB:Database Password=YOUR_DB_PASSWORD;"
         cn = New OleDbConnection(strConnection)
-        Dim a As DataRow, Versions As New DataTable, Users As New DataTable
+        Dim a As DataRow, Users As New DataTable
         Using da As New OleDbDataAdapter("Select * from Ass where Ref=1", strConnection)
             Dim dt As New DataTable
             da.Fill(dt)
             a = dt.Rows(0)
-        End Using
-        Using da As New OleDbDataAdapter("Select TBL, Tblname from TBL order by TBL", strConnection)
-            da.Fill(Versions)
         End Using
         Using da As New OleDbDataAdapter("Select * from Users where Userid=?", strConnection)
             da.SelectCommand.Parameters.AddWithValue("@Userid", strUserid)
@@ -66,6 +63,7 @@ Public Class FrmCoSelector
         End If
         User = strUserid
         VER = ""
+        TS = "CYFCT"
         CC = "______"
         CheckdbVersion(a("Version") & "")
         LoadPeriod()
@@ -80,12 +78,7 @@ Public Class FrmCoSelector
         MDIParent1.Show()
         Changeco = False
         Dept = If(Register = "RegL", "ACCTGP1", a("Dept") & "")   ' a Light licence has department group 1 only (FrmProcess)
-        MDIParent1.ToolStripDropDownButton2.DropDownItems.Clear()
-        MDIParent1.ToolStripDropDownButton2.DropDownItems.Add("Main")
-        For Each v As DataRow In Versions.Rows
-            MDIParent1.ToolStripDropDownButton2.DropDownItems.Add(v("TBL") & ": " & v("Tblname"))
-        Next
-        NoVersions = Versions.Rows.Count
+        MDIParent1.ListVersions()
         MDIParent1.ToolStripDropDownButton2.Text = "Main"
         MDIParent1.ToolStripDropDownButton1.Text = Period
         PeriodLabel()

@@ -81,9 +81,11 @@ Public Class FrmFAMatrix
                 cmd.ExecuteNonQuery()
             Next
         End Using
-        CCTemp = CC
-        FACalc()
-        TSCalcLoop()
+        ' The depreciation is recalculated for each company of the saved rows.
+        For Each CCTemp In Enumerable.Range(0, ss.ActiveSheet.Rows.Count).Select(Function(row) ss.ActiveSheet.Cells(row, 7).Text).Distinct().ToList()
+            FACalc()
+            TSCalcLoop()
+        Next
         MsgBox("Data Saved")
     End Sub
 End Class

@@ -35,6 +35,9 @@ Public Class FrmRpt
             ToolStripComboBox1.Items.Add("FCT" & i)
         Next
         ToolStripComboBox1.Items.Add("ListItem")
+        ' Trade Debtors/Creditors need a forecast year: a view another screen left in TS (LYACT,
+        ' CYBUD...) gives way to CYFCT.
+        If (Action1 = "TradeDebtors" Or Action1 = "TradeCreditors") And Not ToolStripComboBox1.Items.Contains(TS) Then TS = "CYFCT"
         ToolStripComboBox1.Text = TS
 
         Using connection = New OleDbConnection(strConnection)

@@ -101,6 +101,7 @@ Public Class FrmVers
                 cmd.Parameters.AddWithValue("@Tblname", tblname)
                 cmd.ExecuteNonQuery()
                 NoVersions = NoVersions + 1
+                MDIParent1.ListVersions()
                 MsgBox("Verion" & Versno & " has been created")
                 Do : Versno += 1 : Loop While DoesTableExist("NL" & Versno)
                 cn.Close()
@@ -168,6 +169,7 @@ Public Class FrmVers
                     cmd.ExecuteNonQuery()
                     ' NoVersions is kept in step with the rows in TBL.
                     NoVersions = NoVersions - 1
+                    MDIParent1.ListVersions()
                     MsgBox("Version " & Vartext & " has been deleted")
                     cn.Close()
                 End Using

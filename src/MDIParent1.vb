@@ -466,6 +466,23 @@ Public Class MDIParent1
         End If
     End Sub
 
+    ''' <summary>
+    ''' Fills the version drop-down with Main and the versions in TBL. Called when a company is
+    ''' opened and after FrmVers adds or deletes a version.
+    ''' </summary>
+    Public Sub ListVersions()
+        Dim Versions As New DataTable
+        Using da As New OleDbDataAdapter("Select TBL, Tblname from TBL order by TBL", strConnection)
+            da.Fill(Versions)
+        End Using
+        ToolStripDropDownButton2.DropDownItems.Clear()
+        ToolStripDropDownButton2.DropDownItems.Add("Main")
+        For Each v As DataRow In Versions.Rows
+            ToolStripDropDownButton2.DropDownItems.Add(v("TBL") & ": " & v("Tblname"))
+        Next
+        NoVersions = Versions.Rows.Count
+    End Sub
+
     Private Sub ToolStripDropDownButton2_DropDownItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles ToolStripDropDownButton2.DropDownItemClicked
         ' The active form's name is captured before FrmCloseMgt, because after that there is no
         ' child left to read it from.

@@ -181,15 +181,22 @@ Public Class AdminTests
     Public Sub FAMatrix_SavesDepreciationSettings()
         Dim dir = NewData()
         NL(dir, "0030", "001FCT", "BFA")
+        NL(dir, "0031", "001FCT", "BDE")
+        NL(dir, "8000", "001FCT", "DEP")
+        Exec(Company(dir), "UPDATE NL SET Meth3='0', LYACT_12=1200 WHERE ACCT='0030'")
         Ui.Run(Sub()
                    Start(dir)
                    Window().FAMatrixToolStripMenuItem.PerformClick()
                    Dim f = MyProject.Forms.FrmFAMatrix
-                   f.ss.ActiveSheet.Cells(0, 5).Text = "SL"
+                   f.ss.ActiveSheet.Cells(0, 3).Text = "0031"
+                   f.ss.ActiveSheet.Cells(0, 4).Text = "8000"
+                   f.ss.ActiveSheet.Cells(0, 5).Text = "Straight Line"
                    f.ss.ActiveSheet.Cells(0, 6).Text = "25"
                    f.ToolStripButton2.PerformClick()
                End Sub)
-        Assert.Equal(1L, Count(dir, "NL WHERE ACCT='0030' AND Meth1='SL' AND Meth2='25'"))
+        Assert.Equal(1L, Count(dir, "NL WHERE ACCT='0030' AND Meth1='Straight Line' AND Meth2='25'"))
+        ' Saved on all companies (______): the recalculation runs for the rows' company, 001FCT.
+        Assert.Equal("25.0|25.0|-25.0|-50.0", CStr(Scalar(Company(dir), "SELECT (SELECT CYFCT_1||'|'||CYFCT_2 FROM NL WHERE ACCT='8000')||'|'||CYFCT_1||'|'||CYFCT_2 FROM NL WHERE ACCT='0031'")))
     End Sub
 
     <Fact>
@@ -338,9 +345,12 @@ Public Class AdminTests
                        f.ToolStripTextBox1.Text = name
                        f.ToolStripButton1.PerformClick()
                    Next
+                   Dim versions = Function() Window().ToolStripDropDownButton2.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray()
+                   Assert.Equal({"Main", "1: Budget", "2: Draft"}, versions())
                    Edit(f.ss, 0, 1, "Budget 2026")
                    sh.ActiveRowIndex = 1
                    f.ToolStripButton2.PerformClick()
+                   Assert.Equal({"Main", "1: Budget 2026"}, versions())
                    Exec(Company(dir), "UPDATE NL1 SET CYFCT_1=5")
                    sh.ActiveRowIndex = 0
                    f.ToolStripButton3.PerformClick()

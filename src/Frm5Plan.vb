@@ -744,6 +744,7 @@ Public Class Frm5Plan
             ' enables both.
             If ToolStripComboBox2.Text = 2 Then
                 ToolStripTextBox1.Enabled = False
+                ToolStripTextBox2.Enabled = True
             ElseIf ToolStripComboBox2.Text = 3 Then
                 ToolStripTextBox1.Enabled = False
                 ToolStripTextBox2.Enabled = False

@@ -947,4 +947,8 @@ Err_NoConnection:
         Cursor.Current = Cursors.Default
 
     End Sub
+
+    Private Sub ToolStripComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
+        If ToolStripComboBox1.SelectedIndex > 0 Then TextBox4.Text = ToolStripComboBox1.Text
+    End Sub
 End Class

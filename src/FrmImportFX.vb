@@ -154,12 +154,13 @@ L0:
             Dim adoCommand As OleDbCommand
             adoCommand = New OleDbCommand
             adoCommand.Connection = adOLEdbconnection
-            sqlString = "UPDATE FX Set Per1=" & Sect(1) & ",Per2=" & Sect(2) & ",Per3=" & Sect(3) & ",Per4=" & Sect(4) & ",Per5=" & Sect(5) & ",Per6=" & Sect(6) & ",Per7=" & Sect(7) & ",Per8=" & Sect(8) & ",Per9=" & Sect(9) & ",Per10=" & Sect(10) & ",Per11=" & Sect(11) & ",Per12=" & Sect(12) & " where Curr = ? and TS = ?;"
+            sqlString = "UPDATE FX Set Per1=" & Sect(1) & ",Per2=" & Sect(2) & ",Per3=" & Sect(3) & ",Per4=" & Sect(4) & ",Per5=" & Sect(5) & ",Per6=" & Sect(6) & ",Per7=" & Sect(7) & ",Per8=" & Sect(8) & ",Per9=" & Sect(9) & ",Per10=" & Sect(10) & ",Per11=" & Sect(11) & ",Per12=" & Sect(12) & " where Curr = ? and TS = ? and Sect = ?;"
             adoCommand.CommandText = sqlString
-            ' OLE DB parameters are positional, so Curr then TS must match the order of the
+            ' OLE DB parameters are positional, so Curr, TS then Sect must match the order of the
             ' placeholders.
             adoCommand.Parameters.AddWithValue("@Curr", CDbl(ss.ActiveSheet.Cells(e.Row, 1).Text))
             adoCommand.Parameters.AddWithValue("@TS", ss.ActiveSheet.Cells(e.Row, 2).Text)
+            adoCommand.Parameters.AddWithValue("@Sect", ss.ActiveSheet.Cells(e.Row, 3).Text)
             adoCommand.ExecuteNonQuery()
             adOLEdbconnection.Close()
         End Using

@@ -71,12 +71,12 @@ Partial Public Class FrmImportTB
                             command2.Parameters.AddWithValue("?", reader(2) & "")
                             Dim reader2 As OleDbDataReader = command2.ExecuteReader
                             If reader2.HasRows() = False Then
-                                If reader(3) = Nothing Then
+                                If reader(3) & "" = Nothing Then
                                     A = "Other Creditors"
                                 Else
                                     A = reader(3)
                                 End If
-                                If reader(4) = Nothing Then
+                                If reader(4) & "" = Nothing Then
                                     BB = "BWC"
                                 Else
                                     BB = reader(4)
@@ -84,21 +84,21 @@ Partial Public Class FrmImportTB
 
                                 ' Sect is taken from TYPE. Any TYPE starting with CO or OV counts,
                                 ' and a TYPE not in this list gives "0".
-                                If reader(4) = "INC" Then
+                                If BB = "INC" Then
                                     Vartext = "Sales"
-                                ElseIf Strings.Left(reader(4), 2) = "CO" Then
+                                ElseIf Strings.Left(BB, 2) = "CO" Then
                                     Vartext = "Cost of Sales"
-                                ElseIf Strings.Left(reader(4), 2) = "OV" Then
+                                ElseIf Strings.Left(BB, 2) = "OV" Then
                                     Vartext = "Overheads"
-                                ElseIf reader(4) = "DEP" Then
+                                ElseIf BB = "DEP" Then
                                     Vartext = "Depreciation"
-                                ElseIf reader(4) = "XCT" Then
+                                ElseIf BB = "XCT" Then
                                     Vartext = "Exceptionals"
-                                ElseIf reader(4) = "INT" Then
+                                ElseIf BB = "INT" Then
                                     Vartext = "Interest"
-                                ElseIf reader(4) = "TAX" Then
+                                ElseIf BB = "TAX" Then
                                     Vartext = "Corporation Tax"
-                                ElseIf reader(4) = "DIV" Then
+                                ElseIf BB = "DIV" Then
                                     Vartext = "Dividends"
                                 Else
                                     Vartext = "0"
@@ -107,8 +107,8 @@ Partial Public Class FrmImportTB
                                 ss.ActiveSheet.Cells(Rowcnt, 0).Text = reader(0)
                                 ss.ActiveSheet.Cells(Rowcnt, 1).Text = reader(1)
                                 ss.ActiveSheet.Cells(Rowcnt, 2).Text = reader(2)
-                                ss.ActiveSheet.Cells(Rowcnt, 3).Text = reader(4)
-                                ss.ActiveSheet.Cells(Rowcnt, 4).Text = reader(3)
+                                ss.ActiveSheet.Cells(Rowcnt, 3).Text = BB
+                                ss.ActiveSheet.Cells(Rowcnt, 4).Text = A
                                 ss.ActiveSheet.Cells(Rowcnt, 5).Text = "Account Added From TB file"
 
                                 ' Rowcnt is both the count of added accounts and the next free

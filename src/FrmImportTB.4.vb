@@ -343,7 +343,7 @@ Partial Public Class FrmImportTB
                     ' The last field, NLTemp.ACCT, is always null for these rows and is not shown.
                     ' That is why the loop stops at FieldCount - 2.
                     For i = 0 To drDelete.FieldCount - 2
-                        ss.ActiveSheet.Cells(Rowcnt, i).Text = drDelete(i)
+                        ss.ActiveSheet.Cells(Rowcnt, i).Text = drDelete(i) & ""
                     Next
                     ss.ActiveSheet.Cells(Rowcnt, 5).Text = "Orphaned Acct Deleted"
                     Rowcnt += 1

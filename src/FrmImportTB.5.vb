@@ -63,7 +63,7 @@ Partial Public Class FrmImportTB
                         ' Null here. With 6 fields it fills columns 0 to 4, leaves i at 5, and the
                         ' status goes in column 6.
                         For i = 0 To myreader4.FieldCount() - 2
-                            ss.ActiveSheet.Cells(Rowcnt, i).Text = myreader4.Item(i)
+                            ss.ActiveSheet.Cells(Rowcnt, i).Text = myreader4.Item(i) & ""
                         Next i
                         ss.ActiveSheet.Cells(Rowcnt, i + 1).Text = "Orphaned ACCT Deleted"
                         Rowcnt += 1

@@ -314,7 +314,7 @@ Public Class FrmSales
                 ' Each year column is the twelve-month sum times Probability.
                 SQL = "Select Ref,CC,Customercode,Product,Probability,SMAN,Spare1,Curr,ProductSellPrice,ProductCostPrice," &
                 "(CYFCT_1+CYFCT_2+CYFCT_3+CYFCT_4+CYFCT_5+CYFCT_6+CYFCT_7+CYFCT_8+CYFCT_9+CYFCT_10+CYFCT_11+CYFCT_12)*Probability AS [CYFCT], (NYFCT_1+NYFCT_2+NYFCT_3+NYFCT_4+NYFCT_5+NYFCT_6+NYFCT_7+NYFCT_8+NYFCT_9+NYFCT_10+NYFCT_11+NYFCT_12)*Probability AS [FCT2], (FYFCT_1+FYFCT_2+FYFCT_3+FYFCT_4+FYFCT_5+FYFCT_6+FYFCT_7+FYFCT_8+FYFCT_9+FYFCT_10+FYFCT_11+FYFCT_12)*Probability AS [FCT3], " &
-                "(FCT4_1+FCT4_2+FCT4_3+FCT4_4+FCT4_5+FCT4_6+FCT4_7+FCT4_8+FCT4_9+FCT4_10+FCT4_11+FCT4_12)*Probability AS [FCT4], (FCT5_1+FCT5_2+FCT5_3+FCT5_4+FCT5_5+FCT5_6+FCT5_7+FCT5_8+FCT5_9+FCT5_10+FCT5_11+FCT5_12) AS [FCT5], (FCT6_1+FCT6_2+FCT6_3+FCT6_4+FCT6_5+FCT6_6+FCT6_7+FCT6_8+FCT6_9+FCT6_10+FCT6_11+FCT6_12)*Probability AS [FCT6] " &
+                "(FCT4_1+FCT4_2+FCT4_3+FCT4_4+FCT4_5+FCT4_6+FCT4_7+FCT4_8+FCT4_9+FCT4_10+FCT4_11+FCT4_12)*Probability AS [FCT4], (FCT5_1+FCT5_2+FCT5_3+FCT5_4+FCT5_5+FCT5_6+FCT5_7+FCT5_8+FCT5_9+FCT5_10+FCT5_11+FCT5_12)*Probability AS [FCT5], (FCT6_1+FCT6_2+FCT6_3+FCT6_4+FCT6_5+FCT6_6+FCT6_7+FCT6_8+FCT6_9+FCT6_10+FCT6_11+FCT6_12)*Probability AS [FCT6] " &
                 "from Vol" & Main.VER & " WHERE CC like ? " & Criteria1 &
                 " order by Customercode"
             ElseIf ToolStripComboBox4.Text = "ActualsvBudget" Then

@@ -319,17 +319,17 @@ Partial Module Recalc
                     ' summed from the depreciation accounts.
                     If Not EnterDep And reader(4) <> "Enter Dep" Then
                         If reader(4) = "Straight Line" Then
-                            ' DEPNINMNTH1 takes column i + 12, the balance at the end of the
-                            ' previous month, instead of column i + 11, one month earlier.
+                            ' DEPNINMNTH1 takes this month's cost from this pass, BegBal(i - 1),
+                            ' instead of the previous month's, BegBalBf.
                             If DEPNINMNTH1 Then
                                 ' The monthly straight-line charge is rate × (balance − Meth3 −
                                 ' Meth3DepCty) / 100 / 12; rate 20, balance 12000 and the others 0
                                 ' give 200. When the remaining BegBal plus CumDepBf is below that,
                                 ' only the remainder is charged, so the charge never exceeds it.
-                                AccDep(i) = If(BegBal(i - 1) + CumDepBf + Meth3DepPY(i - 1) < Int(reader(5) * (reader(i + 12) - reader(1)) / 100 / 12), BegBal(i - 1) + CumDepBf, Int(reader(5) * (reader(i + 12) - reader(1) - Meth3DepCty(i - 1)) / 100 / 12))
+                                AccDep(i) = If(BegBal(i - 1) + CumDepBf + Meth3DepPY(i - 1) < Int(reader(5) * (BegBal(i - 1) - reader(1)) / 100 / 12), BegBal(i - 1) + CumDepBf, Int(reader(5) * (BegBal(i - 1) - reader(1) - Meth3DepCty(i - 1)) / 100 / 12))
 
                             Else
-                                AccDep(i) = If(BegBal(i - 1) + CumDepBf + Meth3DepPY(i - 1) < Int(reader(5) * (reader(i + 11) - reader(1)) / 100 / 12), BegBal(i - 1) + CumDepBf, Int(reader(5) * (reader(i + 11) - reader(1) - Meth3DepCty(i - 1)) / 100 / 12))
+                                AccDep(i) = If(BegBal(i - 1) + CumDepBf + Meth3DepPY(i - 1) < Int(reader(5) * (BegBalBf - reader(1)) / 100 / 12), BegBal(i - 1) + CumDepBf, Int(reader(5) * (BegBalBf - reader(1) - Meth3DepCty(i - 1)) / 100 / 12))
                             End If
                         Else
                             ' Any other method applies the rate to the balance plus accumulated

@@ -80,21 +80,23 @@ Public Class ImportTests
         NL(dir, "1200", "BCA", 300)
         NL(dir, "5000", "COS", 10)
         Dim f = Book(dir, "TB.xlsx", "4000|Sales|001FCT|Sales|INC|||||-250", "1200|Debtors|001FCT|Debtors|BCA|||||500",
-                     "4100|Other sales|001FCT|Sales|INC|||||-30", "5000|Costs|001fct|Costs|COS|||||40")
+                     "4100|Other sales|001FCT|Sales|INC|||||-30", "2100|Accruals|001FCT|||||||-20", "5000|Costs|001fct|Costs|COS|||||40")
         Ui.Run(Sub()
                    Start(dir)
                    Dim frm = ImportTB(f)
                    Assert.Equal(f, frm.ToolStripTextBox1.Text)
                    frm.ToolStripButton2.PerformClick()
                    Dim sh = frm.ss.ActiveSheet
-                   Assert.Equal(2, sh.Rows.Count)
+                   Assert.Equal(3, sh.Rows.Count)
                    Assert.Equal({"4100", "Account Added From TB file"}, {sh.Cells(0, 0).Text, sh.Cells(0, 5).Text})
-                   Assert.Equal({"5000", "001fct"}, {sh.Cells(1, 0).Text, sh.Cells(1, 2).Text})
+                   Assert.Equal({"2100", "BWC", "Other Creditors"}, {sh.Cells(1, 0).Text, sh.Cells(1, 3).Text, sh.Cells(1, 4).Text})
+                   Assert.Equal({"5000", "001fct"}, {sh.Cells(2, 0).Text, sh.Cells(2, 2).Text})
                End Sub)
         Assert.Contains("The TB for Company 001FCT ; period 2  has been imported", Ui.Said())
         Assert.Equal("-150.0|-150.0", Row(dir, "4000", "CYFCT_2||'|'||CYIMP_1"))
         Assert.Equal("500.0|500.0", Row(dir, "1200", "CYFCT_2||'|'||CYIMP_1"))
         Assert.Equal("Other sales|INC|Sales|999|-30.0", Row(dir, "4100", "ACCTName||'|'||TYPE||'|'||Sect||'|'||ACCTGP||'|'||CYFCT_2"))
+        Assert.Equal("BWC|Other Creditors|0|-20.0", Row(dir, "2100", "TYPE||'|'||ACCTGP0||'|'||Sect||'|'||CYFCT_2"))
     End Sub
 
     <Fact>
@@ -134,6 +136,7 @@ Public Class ImportTests
         NL(dir, "4000", "INC")
         NL(dir, "7000", "OVH")
         NL(dir, "1CASH", "BCA")
+        Exec(Company(dir), "UPDATE NL SET ACCTGP0 = NULL WHERE ACCT = '7000'")
         Dim f = Book(dir, "COA.xlsx", "4000|Sales UK|001FCT|Sales|INC", "5000|Materials|001FCT|Direct costs|COS")
         Ui.Run(Sub()
                    Start(dir)
@@ -183,7 +186,7 @@ Public Class ImportTests
         NL(dir, "4000", "INC")
         NL(dir, "7000", "OVH")
         NL(dir, "1VATIN", "BWC")
-        Exec(Company(dir), "INSERT INTO CC (CC,Name) VALUES ('002FCT','Two'); INSERT INTO NL (ACCT,CC,TYPE) VALUES ('7100','002FCT','OVH')")
+        Exec(Company(dir), "INSERT INTO CC (CC,Name) VALUES ('002FCT','Two'); INSERT INTO NL (ACCT,CC,TYPE) VALUES ('7100','002FCT','OVH'); UPDATE NL SET ACCTGP0 = NULL WHERE ACCT = '7000'")
         Dim f = Book(dir, "COA.xlsx", "4000|Sales|001FCT|Sales|INC")
         Ui.Run(Sub()
                    Start(dir)
@@ -259,6 +262,7 @@ Public Class ImportTests
                    Assert.Equal({"4500", "Missing Account Added"}, {frm.ss1.ActiveSheet.Cells(1, 0).Text, frm.ss1.ActiveSheet.Cells(1, 22).Text})
                End Sub)
         Assert.Equal("1.25|1.0|Euro", CStr(Scalar(Company(dir), "SELECT Per1||'|'||Per2||'|'||CurrName FROM FX WHERE TS='CYFCT' AND Sect='PL'")))
+        Assert.Equal(1.0, CDbl(Scalar(Company(dir), "SELECT Per1 FROM FX WHERE TS='CYFCT' AND Sect='BS'")))
         Assert.Equal("-160.0|-400.0", Row(dir, "4000", "CYFCT_1||'|'||CYFCT_2"))
         Assert.Equal("-80.0|INC", Row(dir, "4500", "CYFCT_1||'|'||TYPE"))
         Assert.Equal("6.4", Row(dir, "S100", "CYFCT_1"))
@@ -334,6 +338,8 @@ Public Class ImportTests
                    Assert.Equal({"NCODE", "4000", "1"}, {frm.ss.ActiveSheet.ColumnHeader.Cells(0, 0).Text, frm.ss.ActiveSheet.Cells(0, 0).Text, CStr(frm.ss.ActiveSheet.Rows.Count)})
                    frm.ToolStripButton4.PerformClick()
                    Assert.Equal({"Select Server:", Environment.MachineName & "\"}, frm.ToolStripComboBox1.Items.Cast(Of String).ToArray())
+                   frm.ToolStripComboBox1.SelectedIndex = 1
+                   Assert.Equal(Environment.MachineName & "\", frm.TextBox4.Text)
                End Sub)
     End Sub
 

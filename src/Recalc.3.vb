@@ -332,10 +332,10 @@ Partial Module Recalc
                                 AccDep(i) = If(BegBal(i - 1) + CumDepBf + Meth3DepPY(i - 1) < Int(reader(5) * (BegBalBf - reader(1)) / 100 / 12), BegBal(i - 1) + CumDepBf, Int(reader(5) * (BegBalBf - reader(1) - Meth3DepCty(i - 1)) / 100 / 12))
                             End If
                         Else
-                            ' Any other method applies the rate to the balance plus accumulated
-                            ' depreciation plus the running total; rate 25 on 48000 gives 1000 a
-                            ' month.
-                            AccDep(i) = Int((reader(5) * (reader(i + 12) + CumDep(i - 1) + Balance(i - 1)) / 100 / 12))
+                            ' Any other method applies the rate to the previous month's cost from
+                            ' this pass, BegBalBf, plus accumulated depreciation plus the running
+                            ' total; rate 25 on 48000 gives 1000 a month.
+                            AccDep(i) = Int((reader(5) * (BegBalBf + CumDep(i - 1) + Balance(i - 1)) / 100 / 12))
                         End If
                     End If
 

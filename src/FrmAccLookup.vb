@@ -218,10 +218,10 @@ Public Class FrmAccLookup
                 ocm.Open()
                 Dim cmd As New OleDbCommand
                 cmd.Connection = ocm
-                ' The link to the previous account is undone only when the account changed and the
-                ' previous one is not 1INT. Its Meth1 and CCName are reset, and its forecasts are
+                ' The link to the previous account is undone only when the choice differs from it and
+                ' the previous one is not 1INT. Its Meth1 and CCName are reset, and its forecasts are
                 ' zeroed.
-                If Accorig <> "1INT" And Acc <> Accorig Then
+                If Accorig <> "1INT" And Vartext <> Accorig Then
                     cmd.CommandText = "UPDATE NL SET Meth1='ENTER',CCName='0' where ACCT = ? and CC = ?;"
                     SetParams(cmd, Accorig, CCTemp)
                     cmd.ExecuteNonQuery()

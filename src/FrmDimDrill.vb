@@ -99,6 +99,7 @@ Public Class FrmDimDrill
 
             If myReader.HasRows Then
                 While myReader.Read
+                    If Rowcnt >= SS.ActiveSheet.Rows.Count Then SS.ActiveSheet.Rows.Count = Rowcnt * 2
                     For i = 0 To myReader.FieldCount - 1
                         ' Null values leave the cell blank.
                         If Not IsDBNull(myReader(i)) Then SS.ActiveSheet.Cells(Rowcnt, i).Text = myReader(i)
@@ -112,7 +113,7 @@ Public Class FrmDimDrill
         SS.ActiveSheet.Rows.Count = Rowcnt + 1
         SS.ActiveSheet.Cells(Rowcnt, 6).Text = "Total:"
         ' R1C1 relative range. With Rowcnt 5, the total row 5 sums rows 0 to 4 of column 7.
-        SS.ActiveSheet.Cells(Rowcnt, 7).Formula = "sum(R[-" & Rowcnt & "]C:R[-1]C)"
+        If Rowcnt > 0 Then SS.ActiveSheet.Cells(Rowcnt, 7).Formula = "sum(R[-" & Rowcnt & "]C:R[-1]C)" Else SS.ActiveSheet.Cells(Rowcnt, 7).Value = 0
         Exit Sub
 L3:
         MsgBox("Error connecting to Dims. Check Password and DSN")

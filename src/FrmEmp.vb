@@ -164,9 +164,9 @@ Public Class FrmEmp
 
                 If FrmReader.HasRows Then
                     Do While FrmReader.Read()
-                        SS1.ActiveSheet.Cells(0, 1).Text = FrmReader(2)
-                        SS1.ActiveSheet.Cells(1, 1).Text = FrmReader(3)
-                        SS1.ActiveSheet.Cells(2, 1).Text = FrmReader(4)
+                        SS1.ActiveSheet.Cells(0, 1).Text = FrmReader(2).ToString()
+                        SS1.ActiveSheet.Cells(1, 1).Text = FrmReader(3).ToString()
+                        SS1.ActiveSheet.Cells(2, 1).Text = FrmReader(4).ToString()
                     Loop
                 End If
                 cn.Close()
@@ -382,12 +382,12 @@ Public Class FrmEmp
             If FrmReader.HasRows Then
                 Do While FrmReader.Read()
                     CalcTotals("Select Ref,CC,Surname,Forenames,Jobtitle,INDIR,Salary,Pensionpc,Erpc,Startmnth,Incmnth,Incperc,Endmnth," & PCString & "," & BonusString & "," & OtherString & " from Emp" & VER & " WHERE INDIR='" & FrmReader(1) & "' and CC like '" & FrmReader(0) & "'")
-                    If Trim(FrmReader(3)) = "" Then
+                    If Trim(FrmReader(3).ToString()) = "" Then
                         For i = 1 To 72
                             EmpI(i) = EmpI(i) + ernicI(i)
                         Next
                     End If
-                    If Trim(FrmReader(4)) = "" Then
+                    If Trim(FrmReader(4).ToString()) = "" Then
                         For i = 1 To 72
                             EmpI(i) = EmpI(i) + PenI(i)
                         Next
@@ -480,7 +480,7 @@ Public Class FrmEmp
                                 ernicI(i) = ernicI(i) + 0
                             End If
                         Else
-                            If FrmReader(6) * EmpAdjust(i) / 12 + FrmReader(i + 84) + FrmReader(i + 156) > ERNIC * 52 / 12 Then
+                            If FrmReader(6) * EmpAdjust(i) * FrmReader(10) / 12 + FrmReader(i + 84) > ERNIC * 52 / 12 Then
                                 ernicI(i) = Math.Round(ernicI(i) + ((FrmReader(6) * EmpAdjust(i) * FrmReader(10) / 12 + FrmReader(i + 84) - (ERNIC * 52 / 12)) * ernicpc / 100 * PenAdjust(i)), 0)
                             Else
                                 ernicI(i) = ernicI(i) + 0
@@ -522,6 +522,7 @@ Public Class FrmEmp
             Do While FrmReader.Read
                 ToolStripComboBox2.Items.Add(FrmReader(0))
             Loop
+            ToolStripComboBox2.Items.Add("0")
             ToolStripComboBox2.SelectedIndex = 0
             FrmReader.Close()
             FrmConnection.Close()
@@ -540,7 +541,7 @@ Public Class FrmEmp
             SS1.ActiveSheet.Cells(1, 1).Text = ""
             SS1.ActiveSheet.Cells(2, 1).Text = ""
         Else
-            DeptFilter = "and INDIR = '" & ToolStripComboBox2.Text & "'"
+            DeptFilter = "and INDIR = '" & Replace(ToolStripComboBox2.Text, "'", "''") & "'"
             DeptName = ToolStripComboBox2.Text
         End If
         Call Emp()
@@ -555,7 +556,7 @@ Public Class FrmEmp
         If ToolStripComboBox2.Text = "0" Then
             Acc = ""
         Else
-            Acc = "and INDIR = '" & ToolStripComboBox2.Text & "'"
+            Acc = "and INDIR = '" & Replace(ToolStripComboBox2.Text, "'", "''") & "'"
         End If
 
         FrmCloseMgt()
@@ -633,6 +634,7 @@ Public Class FrmEmp
                 End If
                 da = New OleDbDataAdapter(SQL, FrmConnection)
                 Dim Sqlud = New OleDbCommandBuilder(da)
+                If ds.Tables.Contains("MyData") Then ds.Tables.Remove("MyData")
                 da.Fill(ds, "MyData")
 
                 dt = ds.Tables("MyData")
@@ -645,7 +647,7 @@ Public Class FrmEmp
                         ElseIf i = 7 Then
                             row(i) = Replace(FigCol(i), "%", "") / 100
                         ElseIf i > 5 Then
-                            row(i) = Int(Replace(FigCol(i), "%", ""))
+                            row(i) = CDbl(Replace(FigCol(i), "%", ""))
                         Else
                             row(i) = FigCol(i)
                         End If
@@ -695,22 +697,24 @@ Public Class FrmEmp
                         If excelReader.HasRows Then
                             Do While excelReader.Read()
                                 If Not IsDBNull(excelReader(0)) Then
-                                    SQL = "SELECT CC,Surname,Forenames,Jobtitle,INDIR,Salary,Pensionpc,Startmnth,Endmnth FROM Emp where Ref = ?"
+                                    SQL = "SELECT CC,Surname,Forenames,Jobtitle,INDIR,Salary,Pensionpc,Startmnth,Endmnth FROM Emp" & VER & " where Ref = ?"
                                     Dim command As New OleDbCommand(SQL, FrmConnection)
                                     command.Parameters.AddWithValue("@Ref", excelReader(0))
                                     Dim dbreader As OleDbDataReader = command.ExecuteReader()
-                                    If Not dbreader.HasRows Then
-                                        Command1.CommandText = "INSERT INTO Emp (CC,Surname,Forenames,Jobtitle,INDIR,Salary,Pensionpc,Startmnth,Endmnth) VALUES(?,?,?,?,?,?,?,?,?);"
+                                    Dim refFound As Boolean = dbreader.HasRows
+                                    dbreader.Close()
+                                    If Not refFound Then
+                                        Command1.CommandText = "INSERT INTO Emp" & VER & " (CC,Surname,Forenames,Jobtitle,INDIR,Salary,Pensionpc,Startmnth,Endmnth) VALUES(?,?,?,?,?,?,?,?,?);"
                                         AddImportParameters(Command1, excelReader)
                                         Command1.ExecuteNonQuery()
                                     Else
-                                        Command1.CommandText = "Update Emp Set CC = ?,Surname = ?,Forenames = ?,Jobtitle = ?,INDIR = ?,Salary = ?,Pensionpc = ?,Startmnth = ?,Endmnth = ? Where Ref = ?;"
+                                        Command1.CommandText = "Update Emp" & VER & " Set CC = ?,Surname = ?,Forenames = ?,Jobtitle = ?,INDIR = ?,Salary = ?,Pensionpc = ?,Startmnth = ?,Endmnth = ? Where Ref = ?;"
                                         AddImportParameters(Command1, excelReader)
                                         Command1.Parameters.AddWithValue("@Ref", excelReader(0))
                                         Command1.ExecuteNonQuery()
                                     End If
                                 Else
-                                    Command1.CommandText = "INSERT INTO Emp (CC,Surname,Forenames,Jobtitle,INDIR,Salary,Pensionpc,Startmnth,Endmnth) VALUES(?,?,?,?,?,?,?,?,?);"
+                                    Command1.CommandText = "INSERT INTO Emp" & VER & " (CC,Surname,Forenames,Jobtitle,INDIR,Salary,Pensionpc,Startmnth,Endmnth) VALUES(?,?,?,?,?,?,?,?,?);"
                                     AddImportParameters(Command1, excelReader)
 
                                     Command1.ExecuteNonQuery()

@@ -71,7 +71,7 @@ Public Class FrmEmpRpt
         For i = 1 To 72 : Ind(i) = 0 : SF(i) = 0 : Next
         Dim ernicpc As Double
         Dim Ernicst As Double
-        ' Rows are preallocated here and trimmed once the totals are written. Each employee takes
+        ' Rows are preallocated here, grown while reading and trimmed once the totals are written. Each employee takes
         ' six rows and the totals block six more, so 500 rows hold 82 employees.
         ss.ActiveSheet.Rows.Count = 500
         Dim cnn As New OleDbConnection(strConnection)
@@ -120,6 +120,7 @@ Public Class FrmEmpRpt
             If rdrEP.HasRows Then
                 r = 0
                 While rdrEP.Read
+                    If ss.ActiveSheet.Rows.Count < r + 12 Then ss.ActiveSheet.Rows.Count += 500
                     ss.ActiveSheet.Cells(r, 13, r, 90).CellType = pctcell
                     For i = 1 To 85
                         ' Field i - 1 goes to column i - 1. Pensionpc (i = 8) is shown as stored,
@@ -188,11 +189,11 @@ Public Class FrmEmpRpt
                         ' spread over 12 months, so Salary 24000 with SF 1 and Incmnth 1 gives
                         ' 2000 a month. Values are rounded to whole units before summing.
                         If rdrEP.Item(6) = 0 Then ' ++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++ FLAT
-                            ss.ActiveSheet.Cells(r, i + 12).Text = Math.Round(((rdrEP.Item(11) * rdrEP.Item(i + 156) * SF(i) * rdrEP.Item(10)) + rdrEP.Item(i + 84)) * Ind(i), 0)
-                            ' The running total leaves out the Item(i + 84) term that the cell
-                            ' above includes. That amount is added to Bonus(i) in the next row
+                            ss.ActiveSheet.Cells(r, i + 12).Text = Math.Round((rdrEP.Item(11) * NullToZero(rdrEP.Item(i + 156)) * SF(i) * rdrEP.Item(10)) * Ind(i), 0)
+                            ' The running total and the cell above both leave out the Item(i + 84)
+                            ' term. That amount is shown and added to Bonus(i) in the next row
                             ' instead.
-                            Emp(i) += Math.Round((rdrEP.Item(11) * rdrEP.Item(i + 156) * SF(i) * rdrEP.Item(10)) * Ind(i), 0)
+                            Emp(i) += Math.Round((rdrEP.Item(11) * NullToZero(rdrEP.Item(i + 156)) * SF(i) * rdrEP.Item(10)) * Ind(i), 0)
                         Else
                             ss.ActiveSheet.Cells(r, i + 12).Text = Math.Round(((rdrEP.Item(6) * SF(i) * rdrEP.Item(10) / 12) * Ind(i)), 0)
                             Emp(i) += Math.Round(((rdrEP.Item(6) * SF(i) * rdrEP.Item(10) / 12) * Ind(i)), 0)
@@ -219,8 +220,8 @@ Public Class FrmEmpRpt
                     ' fraction.
                     For i = 1 To 72
                         If rdrEP.Item(6) = 0 Then
-                            ss.ActiveSheet.Cells(r, i + 12).Text = Math.Round((rdrEP.Item(11) * rdrEP.Item(i + 156) * SF(i) * rdrEP.Item(10)) * Ind(i) * rdrEP.Item(7), 0)
-                            Pen(i) += Math.Round((rdrEP.Item(11) * rdrEP.Item(i + 156) * SF(i) * rdrEP.Item(10)) * Ind(i) * rdrEP.Item(7), 0)
+                            ss.ActiveSheet.Cells(r, i + 12).Text = Math.Round((rdrEP.Item(11) * NullToZero(rdrEP.Item(i + 156)) * SF(i) * rdrEP.Item(10)) * Ind(i) * rdrEP.Item(7), 0)
+                            Pen(i) += Math.Round((rdrEP.Item(11) * NullToZero(rdrEP.Item(i + 156)) * SF(i) * rdrEP.Item(10)) * Ind(i) * rdrEP.Item(7), 0)
                         Else
                             ss.ActiveSheet.Cells(r, i + 12).Text = Math.Round(((rdrEP.Item(6) * SF(i) * rdrEP.Item(10) * Ind(i)) / 12) * rdrEP.Item(7), 0)
                             Pen(i) += Math.Round(((rdrEP.Item(6) * SF(i) * rdrEP.Item(10) * Ind(i)) / 12) * rdrEP.Item(7), 0)
@@ -303,12 +304,17 @@ Public Class FrmEmpRpt
         ' columns 13 to 24, which are months 1 to 12. The range starts at row 1, so row 0 is left
         ' out.
         ss.ActiveSheet.Cells(1, 85, r, 85).Formula = "Sum(RC[-72]:RC[-61])"
-        ss.ActiveSheet.Cells(1, 86, r, 86).Formula = "Sum(RC[-60]:RC[-49])"
-        ss.ActiveSheet.Cells(1, 87, r, 87).Formula = "Sum(RC[-48]:RC[-37])"
-        ss.ActiveSheet.Cells(1, 88, r, 88).Formula = "Sum(RC[-36]:RC[-25])"
-        ss.ActiveSheet.Cells(1, 89, r, 89).Formula = "Sum(RC[-24]:RC[-13])"
-        ss.ActiveSheet.Cells(1, 90, r, 90).Formula = "Sum(RC[-12]:RC[-1])"
+        ss.ActiveSheet.Cells(1, 86, r, 86).Formula = "Sum(RC[-61]:RC[-50])"
+        ss.ActiveSheet.Cells(1, 87, r, 87).Formula = "Sum(RC[-50]:RC[-39])"
+        ss.ActiveSheet.Cells(1, 88, r, 88).Formula = "Sum(RC[-39]:RC[-28])"
+        ss.ActiveSheet.Cells(1, 89, r, 89).Formula = "Sum(RC[-28]:RC[-17])"
+        ss.ActiveSheet.Cells(1, 90, r, 90).Formula = "Sum(RC[-17]:RC[-6])"
     End Sub
+
+    Private Function NullToZero(v As Object) As Double
+        If IsDBNull(v) Then Return 0
+        Return CDbl(v)
+    End Function
 
     Protected Sub ToolStripCombobox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
         Hidecols()

@@ -263,6 +263,7 @@ Public Class FrmFADrill
     End Sub
     Private Sub ToolStripButton2_Click(sender As Object, e As EventArgs) Handles ToolStripButton2.Click
         ' The active row must be a COST row, because only those rows carry the Ref in column 1.
+        If ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRowIndex, 1).Text = "" Then Exit Sub
         If MsgBox("Are you sure you want to change to delete selected Asset?", vbYesNo) = vbYes Then
             Using Conn As New OleDbConnection(strConnection)
                 Conn.Open()
@@ -311,8 +312,8 @@ Public Class FrmFADrill
     End Sub
 
     Private Sub ss_Change(sender As Object, e As ChangeEventArgs) Handles ss.Change
-        ' Only COST rows have a Ref in column 1. The whole row is copied back as Ref, Description,
-        ' BF and months, using the same offset of one between grid column and field. The command
+        ' Only COST rows have a Ref in column 1. The changed cell is copied back to its field among
+        ' Ref, Description, BF and months, using the same offset of one between grid column and field. The command
         ' builder turns the changed row into an UPDATE keyed on Ref.
         If e.Column <> 0 And ss.ActiveSheet.Cells(e.Row, 1).Text <> "" Then
             Using Conn As New OleDbConnection(strConnection)
@@ -326,7 +327,7 @@ Public Class FrmFADrill
                 Dim myTable = myData.Tables("MyData")
                 For Each myRow As DataRow In myTable.Rows
                     For i = 0 To myTable.Columns.Count - 1
-                        myRow(i) = ss.ActiveSheet.Cells(e.Row, i + 1).Text
+                        If i = e.Column - 1 Then myRow(i) = If(ss.ActiveSheet.Cells(e.Row, i + 1).Value, If(i > 1, CObj(0), DBNull.Value))
                     Next
                 Next
                 myAdapter.Update(myData, "MyData")
@@ -340,7 +341,7 @@ Public Class FrmFADrill
                 Dim myCommand As New OleDbCommand
                 myCommand.Connection = Conn
                 myCommand.CommandText = "Update FA Set BALBF = ? where Ref=?;"
-                myCommand.Parameters.AddWithValue("?", CDbl(ss.ActiveSheet.Cells(e.Row, 3).Text))
+                myCommand.Parameters.AddWithValue("?", CDbl(If(ss.ActiveSheet.Cells(e.Row, 3).Value, 0)))
                 myCommand.Parameters.AddWithValue("?", CLng(ss.ActiveSheet.Cells(e.Row - 4, 1).Text))
                 myCommand.ExecuteNonQuery()
             End Using

@@ -162,9 +162,15 @@ Public Class FrmGraph
         SS.ActiveSheet.ColumnHeader.Cells(0, 0).Text = " "
         ' dtTest is emptied before each draw so that rebinding does not repeat months.
         dtTest.Clear()
+        Array.Clear(Sales, 0, Sales.Length)
+        Array.Clear(COS, 0, COS.Length)
+        Array.Clear(Dep, 0, Dep.Length)
+        Array.Clear(OVH, 0, OVH.Length)
+        SS.ActiveSheet.Cells(0, 1, 4, 12).Value = Nothing
         ' TS and VER are pasted into the statement, so TS "CYFCT" reads columns CYFCT_1 to
         ' CYFCT_12 of table NL plus VER; only CC is a parameter. Rows are grouped by the first
         ' letter of TYPE: I, C, O or D.
+        Try
         SQL = "Select " & Main.DistinctStr & " left(TYPE,1), Sum(" & Main.TS & "_1) AS [Per1], Sum(" & Main.TS & "_2) AS [Per2], Sum(" & Main.TS & "_3) AS [Per3], Sum(" & Main.TS & "_4) AS [Per4], Sum(" & Main.TS & "_5) AS [Per5], Sum(" & Main.TS & "_6) AS [Per6], Sum(" & Main.TS & "_7) AS [Per7], Sum(" & Main.TS & "_8) AS [Per8], Sum(" & Main.TS & "_9) AS [Per9], Sum(" & Main.TS & "_10) AS [Per10], Sum(" & Main.TS & "_11) AS [Per11], Sum(" & Main.TS & "_12) AS [Per12] from NL" & Main.VER & " WHERE (left(TYPE,3)='INC' or left(TYPE,3)='COS' or left(TYPE,1)='O' or left(TYPE,2)='DE') and CC like ? GROUP BY left(TYPE,1);"
         Main.cn.Open()
         Dim cmdLY As New OleDbCommand(SQL, Main.cn)
@@ -184,20 +190,26 @@ Public Class FrmGraph
             ElseIf drLY(0) = "C" Then
                 SS.ActiveSheet.Cells(1, 0).Text = "COS"
                 For i = 1 To 12
+                    If Not IsDBNull(drLY(i)) Then
                     SS.ActiveSheet.Cells(1, i).Text = drLY(i)
                     COS(i) = drLY(i)
+                    End If
                 Next
             ElseIf drLY(0) = "D" Then
                 SS.ActiveSheet.Cells(4, 0).Text = "Depreciation"
                 For i = 1 To 12
+                    If Not IsDBNull(drLY(i)) Then
                     SS.ActiveSheet.Cells(4, i).Text = drLY(i)
                     Dep(i) = drLY(i)
+                    End If
                 Next
             Else
                 SS.ActiveSheet.Cells(3, 0).Text = "Overheads"
                 For i = 1 To 12
+                    If Not IsDBNull(drLY(i)) Then
                     SS.ActiveSheet.Cells(3, i).Text = drLY(i)
                     OVH(i) = drLY(i)
+                    End If
                     ' Chart rows are added only while reading the O group. This relies on I, C and
                     ' D having already filled Sales, COS and Dep, which holds when groups arrive
                     ' as C, D, I, O. If there is no O group, the chart gets no points.
@@ -239,7 +251,9 @@ Public Class FrmGraph
             SS.ActiveSheet.Cells(9, i).CellType = pctcell
             SS.ActiveSheet.Cells(9, i).Formula = "R[-4]C/R[-9]C"
         Next
+        Finally
         Main.cn.Close()
+        End Try
         DrawGraphBar()
     End Sub
     Private Sub LineCumProfit()

@@ -20,6 +20,7 @@ Public Class FrmImportDims
     Dim Ncategory As String
     Dim RowCnt As Integer
     Dim strConn As String
+    Dim ImportFailed As Boolean
 
     Private Sub FrmImportDims_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         If CCs = False Then
@@ -151,6 +152,11 @@ Public Class FrmImportDims
             End If
 
             Dim Acctgp2 As Integer
+            If Not IsNumeric(ComboBox6.Text) Then
+                MsgBox("Please select an Account Group")
+                Cursor.Current = Cursors.Default
+                Exit Sub
+            End If
             Acctgp2 = ComboBox6.Text
 
             Dim Singlecc As String
@@ -159,6 +165,11 @@ Public Class FrmImportDims
 
             CCOrig = CC
             DimQuickImp(NCompany, Nmyserver, Ndbase, Nuserid, Ncategory, Npwd, ss, ComboBox1.Text, ComboBox2.Text, Acctgp2, SyncAccs, SyncCC, Orph, Singlecc, ToolStripProgressBar1)
+            If ImportFailed Then
+                ToolStripProgressBar1.Value = 0
+                Cursor.Current = Cursors.Default
+                Exit Sub
+            End If
 
 
             If ComboBox1.Text = "Next Yr" And ComboBox2.Text = "Current Yr" Then
@@ -329,6 +340,8 @@ Public Class FrmImportDims
         ProgressBar1.Maximum = 9
 
         ProgressBar1.Value = 0
+
+        ImportFailed = False
 
         On Error GoTo Err_Handler
 
@@ -585,9 +598,10 @@ Public Class FrmImportDims
             'Update CC
 
             If SyncCC = True Then
-                cmd1.CommandText = "UPDATE NL INNER JOIN NLTEMP ON (NL.ACCT = NLTEMP.NCODE) SET NL.CC = ? + left(NLTEMP.NCATEGORYCODE" & Ncategory & " + '000000',Int(6 - " & CoDigits & "))"
+                cmd1.CommandText = "UPDATE NL INNER JOIN NLTEMP ON (NL.ACCT = NLTEMP.NCODE) SET NL.CC = ? + left(NLTEMP.NCATEGORYCODE" & Ncategory & " + '000000',Int(6 - " & CoDigits & ")) where left(NL.CC," & CoDigits & ")=?"
                 cmd1.Parameters.Clear()
                 cmd1.Parameters.AddWithValue("@CC", "" & NCompany)
+                cmd1.Parameters.AddWithValue("@CCCo", "" & NCompany)
                 cmd1.ExecuteNonQuery()
                 cmd1.Parameters.Clear()
             End If
@@ -827,6 +841,7 @@ Public Class FrmImportDims
         Exit Sub
 
 Err_Handler:
+        ImportFailed = True
         MsgBox("Dimensions connection Failed - Please Check your Password and Connection Information and rerun")
 
     End Sub

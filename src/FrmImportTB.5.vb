@@ -12,10 +12,10 @@ Partial Public Class FrmImportTB
             myCon.Open()
             Dim mycommand = New OleDbCommand With {.Connection = myCon}
 
-            ' SELECT INTO cannot overwrite a table, so the old NLTEMP copy is dropped before each
-            ' rebuild.
+            ' SELECT INTO cannot overwrite a table, so the old NLTEMP copy, if any, is dropped before
+            ' each rebuild.
             Dim DropCommand As New OleDbCommand With {.Connection = myCon, .CommandText = "DROP TABLE NLTEMP;"}
-            DropCommand.ExecuteNonQuery()
+            If DoesTableExist("NLTEMP") Then DropCommand.ExecuteNonQuery()
 
             ' When Cnt is 1, the workbook is read without the Sect column.
             If Cnt = 1 Then
@@ -67,11 +67,11 @@ Partial Public Class FrmImportTB
                         Next i
                         ss.ActiveSheet.Cells(Rowcnt, i + 1).Text = "Orphaned ACCT Deleted"
                         Rowcnt += 1
-                        mycommand.CommandText = "Delete FROM [NL] WHERE ACCT = ? and CC like ?"
+                        mycommand.CommandText = "Delete FROM [NL] WHERE ACCT = ? and CC = ?"
                         ' Parameters are positional, so they are cleared before each delete.
                         mycommand.Parameters.Clear()
                         mycommand.Parameters.AddWithValue("?", myreader4(0))
-                        mycommand.Parameters.AddWithValue("?", Me.ToolStripComboBox1.Text)
+                        mycommand.Parameters.AddWithValue("?", myreader4(2))
                         mycommand.ExecuteNonQuery()
                     End While
                 End If

@@ -48,9 +48,10 @@ Partial Public Class FrmImportTB
         Try
             ss.SaveExcel(CSFilespec, CType(16, FarPoint.Excel.ExcelSaveFlags))
         Catch ex As Exception
-            ' A failed save only shows this message, and Openxlsx below still runs on the same
-            ' path.
-            MsgBox("Check if file already open")
+            ' A failed save shows the error and the file is not opened.
+            MsgBox(ex.Message)
+            ss.ActiveSheet.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
+            Exit Sub
         End Try
         ' A1 style is set only for the save. R1C1 is restored afterwards.
         ss.ActiveSheet.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1

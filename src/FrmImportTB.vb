@@ -78,10 +78,9 @@ Partial Public Class FrmImportTB
             .FileName = "*.xls"
             .Title = "COA to Import"
             .Filter = "xls file(*.xls)|*.xls|xlsx file(*.xlsx)|*.xlsx"
-            .ShowDialog()
+            If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Return
         End With
-        ' The dialog result is not checked, so on cancel this gets the preset "*.xls" pattern or
-        ' the last chosen file.
+        ' On cancel the current path is kept.
         ToolStripTextBox1.Text = OpenFileDialog1.FileName
     End Sub
 

@@ -32,8 +32,8 @@ Public Class FrmProfile
                 SS.ActiveSheet.SetColumnLabel(0, i, sdr.GetName(i))
             Next
             SS.ActiveSheet.SetColumnLabel(0, 14, "Total")
+            r = 0
             If sdr.HasRows Then
-                r = 0
                 While sdr.Read
                     For i = 0 To (sdr.FieldCount - 1)
                         If Not IsDBNull(sdr(i)) Then
@@ -48,9 +48,11 @@ Public Class FrmProfile
         SS.ActiveSheet.Rows.Count = r
         ' R1C1 style is needed for the relative Total formula below.
         SS.ActiveSheet.ReferenceStyle = ReferenceStyle.R1C1
-        SS.ActiveSheet.Cells(0, 2, r - 1, 14).CellType = dbct
-        ' Adds columns 2 to 13 of the same row, so twelve weights of 1 total 12.
-        SS.ActiveSheet.Cells(0, 14, r - 1, 14).Formula = "Sum(RC[-12]:RC[-1])"
+        If r > 0 Then
+            SS.ActiveSheet.Cells(0, 2, r - 1, 14).CellType = dbct
+            ' Adds columns 2 to 13 of the same row, so twelve weights of 1 total 12.
+            SS.ActiveSheet.Cells(0, 14, r - 1, 14).Formula = "Sum(RC[-12]:RC[-1])"
+        End If
     End Sub
     Private Sub ToolStripButton3_Click(sender As Object, e As EventArgs) Handles ToolStripButton3.Click
         Using con As New OleDbConnection(strConnection)
@@ -66,8 +68,9 @@ Public Class FrmProfile
     End Sub
 
     Private Sub ToolStripButton4_Click(sender As Object, e As EventArgs) Handles ToolStripButton4.Click
+        If SS.ActiveSheet.RowCount = 0 OrElse SS.ActiveSheet.ActiveRowIndex < 0 Then Exit Sub
         ' This is the hidden Ref in column 0, not the description text.
-        Dim mPhaseDescription As String = SS.ActiveSheet.Cells(SS.ActiveSheet.ActiveRow.Index, 0).Text
+        Dim mPhaseDescription As String = SS.ActiveSheet.Cells(SS.ActiveSheet.ActiveRowIndex, 0).Text
         If MsgBox("Are you sure you want to delete these records?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             If SS.ActiveSheet.ActiveRow.Index >= 0 Then
                 Using con As New OleDbConnection(strConnection)
@@ -92,8 +95,8 @@ Public Class FrmProfile
         ' Index 0 is unused; 1 to 12 map to grid columns 2 to 13.
         Dim mPhase(12) As Double
         For i = 1 To 12
-            ' An empty or non-numeric cell makes this conversion throw.
-            mPhase(i) = 1 * SS.ActiveSheet.Cells(e.Row, i + 1).Text
+            ' An empty or non-numeric cell is stored as 0.
+            Double.TryParse(SS.ActiveSheet.Cells(e.Row, i + 1).Text, mPhase(i))
         Next
         Dim mPhaseDescription As String = SS.ActiveSheet.Cells(e.Row, 1).Text
         Using con As New OleDbConnection(strConnection)

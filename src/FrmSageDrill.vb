@@ -116,7 +116,7 @@ Public Class FrmSageDrill
             If rdr.HasRows Then
                 While rdr.Read()
                     For i = 0 To rdr.FieldCount - 1
-                        ss.ActiveSheet.Cells(Rowcnt, i).Text = rdr(i)
+                        ss.ActiveSheet.Cells(Rowcnt, i).Text = If(IsDBNull(rdr(i)), "", rdr(i))
                     Next
                     Rowcnt = Rowcnt + 1
                 End While
@@ -127,7 +127,11 @@ Public Class FrmSageDrill
         ss.ActiveSheet.Rows.Count = Rowcnt + 1
         ss.ActiveSheet.Cells(Rowcnt, 8).Text = "Total:"
         ' With 5 data rows the total sits in row 5 and sum(R[-5]C:R[-1]C) covers rows 0 to 4.
-        ss.ActiveSheet.Cells(Rowcnt, 9).Formula = "sum(R[-" & Rowcnt & "]C:R[-1]C)"
+        If Rowcnt > 0 Then
+            ss.ActiveSheet.Cells(Rowcnt, 9).Formula = "sum(R[-" & Rowcnt & "]C:R[-1]C)"
+        Else
+            ss.ActiveSheet.Cells(Rowcnt, 9).Value = 0
+        End If
         Exit Sub
 L3:
         MsgBox("Error connecting to Sage. Check Password and DSN")

@@ -134,6 +134,10 @@ Public Class Frmxls
     End Sub
 
     Private Sub ToolStripButton3_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton3.Click
+        If TextBox1.Text = Nothing Then
+            MsgBox("Please Select Item")
+            Exit Sub
+        End If
         If InStr(ListBox1.SelectedItem, "*") = 1 Then
             File1 = "Favourites\" & TextBox1.Text
         Else
@@ -195,18 +199,29 @@ Public Class Frmxls
 
         If CheckBox1.Checked = True Then
             Action1 = ToolStripComboBox1.Text
-            File1 = ToolStripTextBox1.Text & ".xlsx"
+            File1 = AddedFileName()
             MsgBox("The file: " & ToolStripTextBox1.Text & " has been added from template. Use 'Refresh' button on Excel Add-in to refresh report data")
             OpenExcelss()
         Else
             MsgBox("The file: " & ToolStripTextBox1.Text & " has been added")
             Action1 = ToolStripComboBox1.Text
-            File1 = ToolStripTextBox1.Text & ".xlsx"
+            File1 = AddedFileName()
             FrmCloseMgt()
             Rptsect = "Openxls"
             FrmOpenMgt(FrmStatRpt)
         End If
     End Sub
+
+    Private Function AddedFileName() As String
+        Dim name As String = ToolStripTextBox1.Text
+        If strUserid <> "CONTROLLER" Then
+            name = strUserid & "-" & name
+        End If
+        If ToolStripComboBox1.Text = "MacroRpt" Or ToolStripComboBox1.Text = "Employees" Or ToolStripComboBox1.Text = "FixedAssets" Then
+            Return name & ".xlsm"
+        End If
+        Return name & ".xlsx"
+    End Function
 
     Private Sub ToolStripButton7_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton7.Click
         Excelapp = CreateObject("Excel.Application")
@@ -233,6 +248,7 @@ Public Class Frmxls
                 MDIParent1.ExcelReportsToolStripMenuItem.DropDownItems.Add(xlsFile.Name)
             Next xlsFile
         Else
+            Directory.CreateDirectory(YourPath & "\Favourites")
             File.Copy(YourPath & "\" & TextBox1.Text, YourPath & "\Favourites\" & TextBox1.Text)
             File.Delete(YourPath & "\" & TextBox1.Text)
             MDIParent1.ExcelReportsToolStripMenuItem.DropDownItems.Add(TextBox1.Text)
@@ -321,8 +337,8 @@ Public Class Frmxls
             conn.Open()
             Dim cmd As New OleDbCommand(SQL, conn)
             Dim reader As OleDbDataReader = cmd.ExecuteReader
+            RowCnt = 0
             If reader.HasRows = True Then
-                RowCnt = 0
                 While reader.Read
                     For i = 0 To reader.FieldCount - 1
                         If Not IsDBNull(reader(i)) Then
@@ -337,6 +353,10 @@ Public Class Frmxls
         SS.ActiveSheet.Rows.Count = RowCnt
     End Sub
     Private Sub ToolStripButton10_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton10.Click
+        If SS.ActiveSheet.RowCount = 0 OrElse SS.ActiveSheet.ActiveRow Is Nothing OrElse Not IsNumeric(SS.ActiveSheet.Cells(SS.ActiveSheet.ActiveRow.Index, 0).Text) Then
+            MsgBox("Please Select Item")
+            Exit Sub
+        End If
         If MsgBox("Are you sure you want to delete this record?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             Using conn As New OleDbConnection(strConnection)
                 conn.Open()

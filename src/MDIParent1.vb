@@ -309,6 +309,7 @@ Public Class MDIParent1
         ' If the database file is missing, nothing happens and no message is shown.
         If File.Exists(FileNameFrom) Then
             DbaseDesc = InputBox("Enter a description of backup less than 20 chars")
+            DbaseDesc = String.Join("_", DbaseDesc.Split(Path.GetInvalidFileNameChars()))
             If InStr(Dbsource, ".mdb") > 0 Then
                 ' The dbase\backup folder must already exist, because File.Copy does not create
                 ' folders.

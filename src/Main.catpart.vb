@@ -26,6 +26,7 @@ Partial Module Module1
         Dim Lastrow = Excelapp.Range("NL").Rows.Count
         Dim Lastcolumn = Excelapp.Range("NL").Columns.Count
 
+        Try
         Using Connection As New OleDbConnection(Main.strConnection)
             Connection.Open()
             Dim Command As OleDbCommand = New OleDbCommand
@@ -43,9 +44,9 @@ Partial Module Module1
             ' The last row of the range is never read.
             For i = 6 To Lastrow - 1
                 Dim AccountRange As Microsoft.Office.Interop.Excel.Range = Excelapp.Range("NL").Cells(i, 6)
-                If AccountRange.Value IsNot Nothing AndAlso AccountRange.Value.ToString = "" AndAlso (AccountRange.Value.ToString = "E" Or Vartext = "ENEG") Then
-                    Dim AcctValue As String = CType(Excelapp.Range("NL").Cells(i, 2), Microsoft.Office.Interop.Excel.Range).Value.ToString
-                    Dim CcValue As String = CType(Excelapp.Range("NL").Cells(i, 5), Microsoft.Office.Interop.Excel.Range).Value.ToString
+                If AccountRange.Value IsNot Nothing AndAlso AccountRange.Value.ToString <> "" AndAlso (AccountRange.Value.ToString = "E" Or Vartext = "ENEG") Then
+                    Dim AcctValue As String = Convert.ToString(CType(Excelapp.Range("NL").Cells(i, 2), Microsoft.Office.Interop.Excel.Range).Value)
+                    Dim CcValue As String = Convert.ToString(CType(Excelapp.Range("NL").Cells(i, 5), Microsoft.Office.Interop.Excel.Range).Value)
                     ' A missing account or placeholder cost centre only warns. The row is skipped
                     ' and the loop continues.
                     If AcctValue = Nothing Or CcValue = Nothing Or CcValue = "______" Then
@@ -55,13 +56,13 @@ Partial Module Module1
                         ' With h = 1, column 9 is read.
                         For h = 1 To Lastcolumn - 8
                             'Note the h value is 1 less than used in format or it does not seem to work
-                            Dim FieldName As String = CType(Excelapp.Range("NL").Cells(1, h + 8), Microsoft.Office.Interop.Excel.Range).Value.ToString
+                            Dim FieldName As String = Convert.ToString(CType(Excelapp.Range("NL").Cells(1, h + 8), Microsoft.Office.Interop.Excel.Range).Value)
                             ' The name columns hold text labels and are not written back.
                             If Not (FieldName = Nothing Or FieldName = "CCName" Or FieldName = "ACCTName") Then
                                 ' Period columns named CYFCT_ are written only after the current
                                 ' period. With Period 3, CYFCT_01 to CYFCT_03 are skipped and
                                 ' CYFCT_04 onward are written.
-                                If Not (Left(FieldName, 6) = "CYFCT_" And (Int(Mid(FieldName, InStr(1, FieldName, "_", CompareMethod.Binary) + 1, 2)) < Main.Period + 1)) Then
+                                If Not (Left(FieldName, 6) = "CYFCT_" AndAlso (Int(Mid(FieldName, InStr(1, FieldName, "_", CompareMethod.Binary) + 1, 2)) < Main.Period + 1)) Then
 
                                     Dim FieldValue As String = CType(Excelapp.Range("NL").Cells(i, h + 8), Microsoft.Office.Interop.Excel.Range).Value.ToString
                                     ' The header text is placed into the SQL inside brackets, so
@@ -108,6 +109,7 @@ Partial Module Module1
 
         'FYI - Needed to Save the Workbook close application and kill process
         Excelbook.Save()
+        Finally
         Excelbook.Close()
         Excelapp.Application.Quit()
 
@@ -116,6 +118,7 @@ Partial Module Module1
         releaseObject(Excelbook)
 
         Cursor.Current = Cursors.Default
+        End Try
         MsgBox("Data updated from linked spreadsheet")
 
 

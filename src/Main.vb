@@ -798,11 +798,11 @@ Module Main
             MDIParent1.StaffToolStripMenuItem.Visible = False
         End If
 
-        ' This is the final setting for the TB button. It is shown whenever Period is not 0, even
-        ' after the Access block above hid it, and it is hidden in forecast mode.
+        ' This is the final setting for the TB button. It is shown when Period is not 0 for a user
+        ' with Access, and it is hidden in forecast mode.
         If Period = 0 Then  'Disable TB button
             MDIParent1.ToolStripButton8.Visible = False
-        Else
+        ElseIf Access = True Then
             MDIParent1.ToolStripButton8.Visible = True
         End If
     End Sub
@@ -836,54 +836,63 @@ Module Main
             LYACTYTD = "LYACT_1 + LYACT_2 + LYACT_3"
         ElseIf Period = 4 Then
             CYFCTYTD = "CYFCT_1 + CYFCT_2 + CYFCT_3 + CYFCT_4"
+            FYFCTYTD = "FYFCT_1 + FYFCT_2 + FYFCT_3 + FYFCT_4"
             CYBUDYTD = "CYBUD_1 + CYBUD_2 + CYBUD_3 + CYBUD_4"
             CYBUD1YTD = "CYBUD1_1 + CYBUD1_2 + CYBUD1_3 + CYBUD1_4"
             CYBUD2YTD = "CYBUD2_1 + CYBUD2_2 + CYBUD2_3 + CYBUD2_4"
             LYACTYTD = "LYACT_1 + LYACT_2 + LYACT_3 + LYACT_4"
         ElseIf Period = 5 Then
             CYFCTYTD = "CYFCT_1 + CYFCT_2 + CYFCT_3 + CYFCT_4 + CYFCT_5"
+            FYFCTYTD = "FYFCT_1 + FYFCT_2 + FYFCT_3 + FYFCT_4 + FYFCT_5"
             CYBUDYTD = "CYBUD_1 + CYBUD_2 + CYBUD_3 + CYBUD_4 + CYBUD_5"
             CYBUD1YTD = "CYBUD1_1 + CYBUD1_2 + CYBUD1_3 + CYBUD1_4 + CYBUD1_5"
             CYBUD2YTD = "CYBUD2_1 + CYBUD2_2 + CYBUD2_3 + CYBUD2_4 + CYBUD2_5"
             LYACTYTD = "LYACT_1 + LYACT_2 + LYACT_3 + LYACT_4 + LYACT_5"
         ElseIf Period = 6 Then
             CYFCTYTD = "CYFCT_1 + CYFCT_2 + CYFCT_3 + CYFCT_4 + CYFCT_5 + CYFCT_6"
+            FYFCTYTD = "FYFCT_1 + FYFCT_2 + FYFCT_3 + FYFCT_4 + FYFCT_5 + FYFCT_6"
             CYBUDYTD = "CYBUD_1 + CYBUD_2 + CYBUD_3 + CYBUD_4 + CYBUD_5 + CYBUD_6"
             CYBUD1YTD = "CYBUD1_1 + CYBUD1_2 + CYBUD1_3 + CYBUD1_4 + CYBUD1_5 + CYBUD1_6"
             CYBUD2YTD = "CYBUD2_1 + CYBUD2_2 + CYBUD2_3 + CYBUD2_4 + CYBUD2_5 + CYBUD2_6"
             LYACTYTD = "LYACT_1 + LYACT_2 + LYACT_3 + LYACT_4 + LYACT_5 + LYACT_6"
         ElseIf Period = 7 Then
             CYFCTYTD = "CYFCT_1 + CYFCT_2 + CYFCT_3 + CYFCT_4 + CYFCT_5 + CYFCT_6 + CYFCT_7"
+            FYFCTYTD = "FYFCT_1 + FYFCT_2 + FYFCT_3 + FYFCT_4 + FYFCT_5 + FYFCT_6 + FYFCT_7"
             CYBUDYTD = "CYBUD_1 + CYBUD_2 + CYBUD_3 + CYBUD_4 + CYBUD_5 + CYBUD_6 + CYBUD_7"
             CYBUD1YTD = "CYBUD1_1 + CYBUD1_2 + CYBUD1_3 + CYBUD1_4 + CYBUD1_5 + CYBUD1_6 + CYBUD1_7"
             CYBUD2YTD = "CYBUD2_1 + CYBUD2_2 + CYBUD2_3 + CYBUD2_4 + CYBUD2_5 + CYBUD2_6 + CYBUD2_7"
             LYACTYTD = "LYACT_1 + LYACT_2 + LYACT_3 + LYACT_4 + LYACT_5 + LYACT_6 + LYACT_7"
         ElseIf Period = 8 Then
             CYFCTYTD = "CYFCT_1 + CYFCT_2 + CYFCT_3 + CYFCT_4 + CYFCT_5 + CYFCT_6 + CYFCT_7 + CYFCT_8"
+            FYFCTYTD = "FYFCT_1 + FYFCT_2 + FYFCT_3 + FYFCT_4 + FYFCT_5 + FYFCT_6 + FYFCT_7 + FYFCT_8"
             CYBUDYTD = "CYBUD_1 + CYBUD_2 + CYBUD_3 + CYBUD_4 + CYBUD_5 + CYBUD_6 + CYBUD_7 + CYBUD_8"
             CYBUD1YTD = "CYBUD1_1 + CYBUD1_2 + CYBUD1_3 + CYBUD1_4 + CYBUD1_5 + CYBUD1_6 + CYBUD1_7 + CYBUD1_8"
             CYBUD2YTD = "CYBUD2_1 + CYBUD2_2 + CYBUD2_3 + CYBUD2_4 + CYBUD2_5 + CYBUD2_6 + CYBUD2_7 + CYBUD2_8"
             LYACTYTD = "LYACT_1 + LYACT_2 + LYACT_3 + LYACT_4 + LYACT_5 + LYACT_6 + LYACT_7 + LYACT_8"
         ElseIf Period = 9 Then
             CYFCTYTD = "CYFCT_1 + CYFCT_2 + CYFCT_3 + CYFCT_4 + CYFCT_5 + CYFCT_6 + CYFCT_7 + CYFCT_8 + CYFCT_9"
+            FYFCTYTD = "FYFCT_1 + FYFCT_2 + FYFCT_3 + FYFCT_4 + FYFCT_5 + FYFCT_6 + FYFCT_7 + FYFCT_8 + FYFCT_9"
             CYBUDYTD = "CYBUD_1 + CYBUD_2 + CYBUD_3 + CYBUD_4 + CYBUD_5 + CYBUD_6 + CYBUD_7 + CYBUD_8 + CYBUD_9"
             CYBUD1YTD = "CYBUD1_1 + CYBUD1_2 + CYBUD1_3 + CYBUD1_4 + CYBUD1_5 + CYBUD1_6 + CYBUD1_7 + CYBUD1_8 + CYBUD1_9"
             CYBUD2YTD = "CYBUD2_1 + CYBUD2_2 + CYBUD2_3 + CYBUD2_4 + CYBUD2_5 + CYBUD2_6 + CYBUD2_7 + CYBUD2_8 + CYBUD2_9"
             LYACTYTD = "LYACT_1 + LYACT_2 + LYACT_3 + LYACT_4 + LYACT_5 + LYACT_6 + LYACT_7 + LYACT_8 + LYACT_9"
         ElseIf Period = 10 Then
             CYFCTYTD = "CYFCT_1 + CYFCT_2 + CYFCT_3 + CYFCT_4 + CYFCT_5 + CYFCT_6 + CYFCT_7 + CYFCT_8 + CYFCT_9 + CYFCT_10"
+            FYFCTYTD = "FYFCT_1 + FYFCT_2 + FYFCT_3 + FYFCT_4 + FYFCT_5 + FYFCT_6 + FYFCT_7 + FYFCT_8 + FYFCT_9 + FYFCT_10"
             CYBUDYTD = "CYBUD_1 + CYBUD_2 + CYBUD_3 + CYBUD_4 + CYBUD_5 + CYBUD_6 + CYBUD_7 + CYBUD_8 + CYBUD_9 + CYBUD_10"
             CYBUD1YTD = "CYBUD1_1 + CYBUD1_2 + CYBUD1_3 + CYBUD1_4 + CYBUD1_5 + CYBUD1_6 + CYBUD1_7 + CYBUD1_8 + CYBUD1_9 + CYBUD1_10"
             CYBUD2YTD = "CYBUD2_1 + CYBUD2_2 + CYBUD2_3 + CYBUD2_4 + CYBUD2_5 + CYBUD2_6 + CYBUD2_7 + CYBUD2_8 + CYBUD2_9 + CYBUD2_10"
             LYACTYTD = "LYACT_1 + LYACT_2 + LYACT_3 + LYACT_4 + LYACT_5 + LYACT_6 + LYACT_7 + LYACT_8 + LYACT_9 + LYACT_10"
         ElseIf Period = 11 Then
             CYFCTYTD = "CYFCT_1 + CYFCT_2 + CYFCT_3 + CYFCT_4 + CYFCT_5 + CYFCT_6 + CYFCT_7 + CYFCT_8 + CYFCT_9 + CYFCT_10 + CYFCT_11"
+            FYFCTYTD = "FYFCT_1 + FYFCT_2 + FYFCT_3 + FYFCT_4 + FYFCT_5 + FYFCT_6 + FYFCT_7 + FYFCT_8 + FYFCT_9 + FYFCT_10 + FYFCT_11"
             CYBUDYTD = "CYBUD_1 + CYBUD_2 + CYBUD_3 + CYBUD_4 + CYBUD_5 + CYBUD_6 + CYBUD_7 + CYBUD_8 + CYBUD_9 + CYBUD_10 + CYBUD_11"
             CYBUD1YTD = "CYBUD1_1 + CYBUD1_2 + CYBUD1_3 + CYBUD1_4 + CYBUD1_5 + CYBUD1_6 + CYBUD1_7 + CYBUD1_8 + CYBUD1_9 + CYBUD1_10 + CYBUD1_11"
             CYBUD2YTD = "CYBUD2_1 + CYBUD2_2 + CYBUD2_3 + CYBUD2_4 + CYBUD2_5 + CYBUD2_6 + CYBUD2_7 + CYBUD2_8 + CYBUD2_9 + CYBUD2_10 + CYBUD2_11"
             LYACTYTD = "LYACT_1 + LYACT_2 + LYACT_3 + LYACT_4 + LYACT_5 + LYACT_6 + LYACT_7 + LYACT_8 + LYACT_9 + LYACT_10 + LYACT_11"
         ElseIf Period = 12 Then
             CYFCTYTD = "CYFCT_1 + CYFCT_2 + CYFCT_3 + CYFCT_4 + CYFCT_5 + CYFCT_6 + CYFCT_7 + CYFCT_8 + CYFCT_9 + CYFCT_10 + CYFCT_11 + CYFCT_12"
+            FYFCTYTD = "FYFCT_1 + FYFCT_2 + FYFCT_3 + FYFCT_4 + FYFCT_5 + FYFCT_6 + FYFCT_7 + FYFCT_8 + FYFCT_9 + FYFCT_10 + FYFCT_11 + FYFCT_12"
             CYBUDYTD = "CYBUD_1 + CYBUD_2 + CYBUD_3 + CYBUD_4 + CYBUD_5 + CYBUD_6 + CYBUD_7 + CYBUD_8 + CYBUD_9 + CYBUD_10 + CYBUD_11 + CYBUD_12"
             CYBUD1YTD = "CYBUD1_1 + CYBUD1_2 + CYBUD1_3 + CYBUD1_4 + CYBUD1_5 + CYBUD1_6 + CYBUD1_7 + CYBUD1_8 + CYBUD1_9 + CYBUD1_10 + CYBUD1_11 + CYBUD1_12"
             CYBUD2YTD = "CYBUD2_1 + CYBUD2_2 + CYBUD2_3 + CYBUD2_4 + CYBUD2_5 + CYBUD2_6 + CYBUD2_7 + CYBUD2_8 + CYBUD2_9 + CYBUD2_10 + CYBUD2_11 + CYBUD2_12"
@@ -1050,9 +1059,8 @@ Module Main
     ''' <summary>
     ''' Replaces the FX table in the company database with a copy of FX from Plan.mdb. The table is
     ''' dropped first because SELECT ... INTO creates its target and fails if that table already
-    ''' exists. On Error Resume Next lets the drop fail when FX is absent and carry on. It also
-    ''' passes over any error in the copy, so a failed copy can leave the company database with no
-    ''' FX table.
+    ''' exists. On Error Resume Next lets the drop fail when FX is absent and carry on. An error in
+    ''' the copy is raised to the caller.
     ''' </summary>
     Public Sub UpdateFXTbl()
         'Save FX Table from Plan.mdb
@@ -1067,6 +1075,7 @@ Module Main
             cmd.ExecuteNonQuery()
         End Using
 
+        On Error GoTo 0
         strConnPlan = "PROVIDER=" + Provider + ";" + "DATA SOURCE=" + ProPath + "\Plan.mdb;" + ";Jet OLEDB:Database Password=YOUR_DB_PASSWORD;"
         Using cn As New OleDbConnection(strConnPlan)
             cn.Open()

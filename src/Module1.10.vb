@@ -135,8 +135,8 @@ Partial Module Module1
                                     ss.ActiveSheet.Cells(Rowcnt, j + 12).CellType = dbct
                                     ' Each month is three characters long, and month j starts at
                                     ' character 3j+1. For example, j = 2 reads characters 7 to 9
-                                    ' into column 14. Any "0;" is removed first.
-                                    ss.ActiveSheet.Cells(Rowcnt, j + 12).Text = Mid(Replace(reader2(i), "0;", ""), (3 * j) + 1, 3)
+                                    ' into column 14. A leading "0;" (zero debtor days) is skipped first.
+                                    ss.ActiveSheet.Cells(Rowcnt, j + 12).Text = Mid(CStr(reader2(i)), If(Microsoft.VisualBasic.Left(CStr(reader2(i)), 2) = "0;", 3, 1) + (3 * j), 3)
                                 Next
                             Else
                                 ss.ActiveSheet.Cells(Rowcnt, i).Text = reader2(i)

@@ -90,7 +90,7 @@ Partial Module Module1
                         ' An INV field holds 12 months: either a list with exactly 11 commas, or
                         ' fixed-width text of 9 characters per month. For example, month i=2 takes
                         ' characters 19 to 27.
-                        If Len(rdr1.Item(x + 2)) - Len(rdr1.Item(x + 2).Replace(",", "")) = 11 Then
+                        If Not IsDBNull(rdr1.Item(x + 2)) AndAlso Len(rdr1.Item(x + 2)) - Len(rdr1.Item(x + 2).Replace(",", "")) = 11 Then
                             Vartext = rdr1.Item(x + 2)
                             Dim barz() As String = Vartext.Split(",")
                             For i = 0 To 11

@@ -159,8 +159,8 @@ Partial Module Module1
                         For i = 0 To dR2.FieldCount - 2
                             If i > 7 Then
                                 ss.ActiveSheet.Cells(Rowcnt, i + 1).CellType = dbct
-                                ' Only a Type of exactly "INC" has its figures sign-flipped.
-                                If dR2.Item(0) = "INC" Then
+                                ' Any Type starting with "INC" has its figures sign-flipped.
+                                If Left(dR2.Item(0), 3) = "INC" Then
                                     ss.ActiveSheet.Cells(Rowcnt, i + 1).Text = -dR2.Item(i + 1)
                                 Else
                                     ss.ActiveSheet.Cells(Rowcnt, i + 1).Text = dR2.Item(i + 1)
@@ -189,7 +189,7 @@ Partial Module Module1
                             ' With a single base, the account row is two rows up and its base is
                             ' directly above.
                             ss.ActiveSheet.Cells(Rowcnt, i + 1).Formula = "R[-2]C/R[-1]C"
-                        Else
+                        ElseIf nL > 1 Then
                             ' With several bases, the account row sits nL+1 rows up and the bases
                             ' fill the nL rows between. For example, nL = 3 gives
                             ' R[-4]C/Sum(R[-1]C:R[-3]C).
@@ -198,6 +198,9 @@ Partial Module Module1
 
 
                     Next
+
+                    dR2.Close()
+                    ar2.Dispose()
 
                     ' Skipping two rows leaves one blank row between account blocks.
                     Rowcnt = Rowcnt + 2

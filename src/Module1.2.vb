@@ -135,9 +135,9 @@ Partial Module Module1
                                 Do While dr.Read()
                                     ss.ActiveSheet.Cells(k + 3, 6).text = " "
                                     If Vartext = "I" Then
-                                        ss.ActiveSheet.Cells(k + 3, i).text = dr(1) / InvCnt
+                                        ss.ActiveSheet.Cells(k + 3, i).text = dr(i - 7) / InvCnt
                                     Else
-                                        ss.ActiveSheet.Cells(k + 3, i).text = -(dr(1)) / InvCnt
+                                        ss.ActiveSheet.Cells(k + 3, i).text = -(dr(i - 7)) / InvCnt
                                     End If
                                 Loop
                             End If
@@ -244,6 +244,7 @@ Partial Module Module1
                         Next
                         ss.ActiveSheet.Cells(k + 3, 6).text = "Updated"
                     Loop
+                    dr.Close()
 
                 ElseIf Vartext = "IADD" Or Vartext = "IDIS" Then 'Add or subtract from account function
 
@@ -272,9 +273,6 @@ Partial Module Module1
                             For i = 7 To NumCols
                                 ColText = ss.ActiveSheet.Cells(0, i - 1).Text
                                 If Right(ColText, 3) = "PER" Then
-                                    If StrAr(i) = Nothing Then
-                                        StrAr(i) = 0
-                                    End If
                                     If Left(ColText, 6) = "CYFCT_" Then
                                         NC1 = Period - 1
                                     ElseIf Left(ColText, 6) = "NYFCT_" Then
@@ -290,22 +288,25 @@ Partial Module Module1
                                     Else
                                         NC1 = 999
                                     End If
+                                    If NC1 <> 999 AndAlso StrAr(NC1) = Nothing Then
+                                        StrAr(NC1) = 0
+                                    End If
                                     If NC1 <> 999 Then ss.ActiveSheet.Cells(k + 3, i - 1).Text = StrAr(NC1)
                                 ElseIf Right(ColText, 3) = "YTD" Then
                                     NC1 = 999
                                 ElseIf Right(ColText, 3) = "TOT" Then
                                     If Left(ColText, 6) = "CYFCT_" Then
-                                        ss.ActiveSheet.Cells(k + 3, i + 5).Text = Int(StrAr(0)) + Int(StrAr(1)) + Int(StrAr(2)) + Int(StrAr(3)) + Int(StrAr(4)) + Int(StrAr(5)) + Int(StrAr(6)) + Int(StrAr(7)) + Int(StrAr(8)) + Int(StrAr(9)) + Int(StrAr(10)) + Int(StrAr(11))
+                                        ss.ActiveSheet.Cells(k + 3, i - 1).Text = Int(StrAr(0)) + Int(StrAr(1)) + Int(StrAr(2)) + Int(StrAr(3)) + Int(StrAr(4)) + Int(StrAr(5)) + Int(StrAr(6)) + Int(StrAr(7)) + Int(StrAr(8)) + Int(StrAr(9)) + Int(StrAr(10)) + Int(StrAr(11))
                                     ElseIf Left(ColText, 6) = "NYFCT_" Then
-                                        ss.ActiveSheet.Cells(k + 3, i + 5).Text = StrAr(12) + StrAr(13) + StrAr(14) + StrAr(15) + StrAr(16) + StrAr(17) + StrAr(18) + StrAr(19) + StrAr(20) + StrAr(21) + StrAr(22) + StrAr(23)
+                                        ss.ActiveSheet.Cells(k + 3, i - 1).Text = Int(StrAr(12)) + Int(StrAr(13)) + Int(StrAr(14)) + Int(StrAr(15)) + Int(StrAr(16)) + Int(StrAr(17)) + Int(StrAr(18)) + Int(StrAr(19)) + Int(StrAr(20)) + Int(StrAr(21)) + Int(StrAr(22)) + Int(StrAr(23))
                                     ElseIf Left(ColText, 6) = "FYFCT_" Then
-                                        ss.ActiveSheet.Cells(k + 3, i + 5).Text = StrAr(0) + StrAr(1) + StrAr(2) + StrAr(3) + StrAr(4) + StrAr(5) + StrAr(6) + StrAr(7) + StrAr(8) + StrAr(9) + StrAr(10) + StrAr(11)
+                                        ss.ActiveSheet.Cells(k + 3, i - 1).Text = Int(StrAr(24)) + Int(StrAr(25)) + Int(StrAr(26)) + Int(StrAr(27)) + Int(StrAr(28)) + Int(StrAr(29)) + Int(StrAr(30)) + Int(StrAr(31)) + Int(StrAr(32)) + Int(StrAr(33)) + Int(StrAr(34)) + Int(StrAr(35))
                                     ElseIf Left(ColText, 5) = "FCT4_" Then
-                                        ss.ActiveSheet.Cells(k + 3, i + 5).Text = StrAr(0) + StrAr(1) + StrAr(2) + StrAr(3) + StrAr(4) + StrAr(5) + StrAr(6) + StrAr(7) + StrAr(8) + StrAr(9) + StrAr(10) + StrAr(11)
+                                        ss.ActiveSheet.Cells(k + 3, i - 1).Text = Int(StrAr(36)) + Int(StrAr(37)) + Int(StrAr(38)) + Int(StrAr(39)) + Int(StrAr(40)) + Int(StrAr(41)) + Int(StrAr(42)) + Int(StrAr(43)) + Int(StrAr(44)) + Int(StrAr(45)) + Int(StrAr(46)) + Int(StrAr(47))
                                     ElseIf Left(ColText, 5) = "FCT5_" Then
-                                        ss.ActiveSheet.Cells(k + 3, i + 5).Text = StrAr(0) + StrAr(1) + StrAr(2) + StrAr(3) + StrAr(4) + StrAr(5) + StrAr(6) + StrAr(7) + StrAr(8) + StrAr(9) + StrAr(10) + StrAr(11)
+                                        ss.ActiveSheet.Cells(k + 3, i - 1).Text = Int(StrAr(48)) + Int(StrAr(49)) + Int(StrAr(50)) + Int(StrAr(51)) + Int(StrAr(52)) + Int(StrAr(53)) + Int(StrAr(54)) + Int(StrAr(55)) + Int(StrAr(56)) + Int(StrAr(57)) + Int(StrAr(58)) + Int(StrAr(59))
                                     ElseIf Left(ColText, 5) = "FCT6_" Then
-                                        ss.ActiveSheet.Cells(k + 3, i + 5).Text = StrAr(0) + StrAr(1) + StrAr(2) + StrAr(3) + StrAr(4) + StrAr(5) + StrAr(6) + StrAr(7) + StrAr(8) + StrAr(9) + StrAr(10) + StrAr(11)
+                                        ss.ActiveSheet.Cells(k + 3, i - 1).Text = Int(StrAr(60)) + Int(StrAr(61)) + Int(StrAr(62)) + Int(StrAr(63)) + Int(StrAr(64)) + Int(StrAr(65)) + Int(StrAr(66)) + Int(StrAr(67)) + Int(StrAr(68)) + Int(StrAr(69)) + Int(StrAr(70)) + Int(StrAr(71))
                                     End If
                                 Else
                                     If Left(ColText, 6) = "CYFCT_" Then
@@ -332,6 +333,7 @@ Partial Module Module1
                         Loop
 
                     End If
+                    dr.Close()
 
                 ElseIf Vartext = "IPER" Then
 
@@ -421,19 +423,22 @@ Partial Module Module1
                             Else
                                 Ctr1 = 0
                                 Do While dr.Read()
-                                    Dim NYFCTInv As String = dr(2)
+                                    Dim NYFCTInv As String = If(IsDBNull(dr(2)), "", dr(2).ToString())
                                     Dim DDArr As Object = Split(NYFCTInv, ",")
                                     ss.ActiveSheet.Cells(k + 3, 6).Text = "Updated"
                                     If Cntdry = "DRAWDOWN" Then
                                         If NYFCTInv <> "0" And NYFCTInv <> Nothing AndAlso Int(DDArr(NC1)) < 0 Then
                                             Ctr1 = Ctr1 + Int(DDArr(NC1))
                                         End If
-                                    Else
+                                    ElseIf NYFCTInv <> "0" And NYFCTInv <> Nothing Then
                                         Ctr1 = Int(DDArr(NC1))
+                                    Else
+                                        Ctr1 = 0
                                     End If
                                 Loop
                                 ss.ActiveSheet.Cells(k + 3, i - 1).Text = Ctr1
                             End If
+                            dr.Close()
 
                         End If
 
@@ -460,6 +465,7 @@ Partial Module Module1
                             End If
                         Loop
                     End If
+                    dr.Close()
 
                 End If
             Next k

@@ -75,7 +75,7 @@ Partial Module Module1
                                 ' Current-year columns for closed periods are skipped. With Period
                                 ' 3, "CYFCT_03" gives 3 < 4 and is skipped, while "CYFCT_04" is
                                 ' written.
-                                If Not (Left(VartextSTR, 6) = "CYFCT_" And Int(Mid(VartextSTR, InStr(1, VartextSTR, "_") + 1, 2)) < Period + 1) Then
+                                If Not (Left(VartextSTR, 6) = "CYFCT_" AndAlso Int(Mid(VartextSTR, InStr(1, VartextSTR, "_") + 1, 2)) < Period + 1) Then
                                     Vartext1 = ss.ActiveSheet.Cells(i, [iF] + 6).value
                                     ' ENEG rows store the negated screen value, so 1500 on screen
                                     ' is saved as -1500.
@@ -137,8 +137,10 @@ Partial Module Module1
                         ElseIf Left(VartextSTR, 5) = "FCT6_" Then
                             VarField = "INV6"
                             x = Int(Mid(VartextSTR, 6, 2)) - 1
+                        Else
+                            VarField = ""
                         End If
-                        If VartextSTR <> Nothing And VartextSTR <> ("CCName") And VartextSTR <> ("ACCTName") Then
+                        If VarField <> "" And VartextSTR <> Nothing And VartextSTR <> ("CCName") And VartextSTR <> ("ACCTName") Then
                             ' The cost centre is matched with LIKE here, but the update below
                             ' matches it with "=".
                             SQL = "Select ACCT, CC, " & VarField & ", Ref from NL where ACCT = ? and CC like ?;"
@@ -149,20 +151,18 @@ Partial Module Module1
                             If Not reader.HasRows Then
                                 ss.ActiveSheet.Cells(i, 6).Text = "Fail"
                             Else
-                                ss.Row = 1
                                 While (reader.Read())
                                     Vartext1 = reader.Item(2)
-                                    ' The stored value is a comma-separated list. Only the first
-                                    ' 12 entries are written back, so the list must hold at least
-                                    ' 12.
+                                    ' The stored value is a comma-separated list, padded with 0
+                                    ' to at least 12 entries, and all of its entries are written back.
                                     Dim arr() As String = Split(Vartext1, ",")
-                                    ss.row = i
-                                    ss.col = [iF] + 6
-                                    arr(x) = Int(ss.Text)
+                                    If UBound(arr) < 11 Then arr = Split(Vartext1 & Replace(Space(11 - UBound(arr)), " ", ",0"), ",")
+                                    Dim CellText As String = ss.ActiveSheet.Cells(i, [iF] + 6).Text
+                                    If CellText <> "" Then arr(x) = Int(CellText) Else arr(x) = ""
                                     If Not arr(x) = Nothing Then
                                         oCmd.CommandText = "Update NL Set " & VarField & " = ? where ACCT=? and CC = ?"
                                         oCmd.Parameters.Clear()
-                                        oCmd.Parameters.AddWithValue("@Value", arr(0) & "," & arr(1) & "," & arr(2) & "," & arr(3) & "," & arr(4) & "," & arr(5) & "," & arr(6) & "," & arr(7) & "," & arr(8) & "," & arr(9) & "," & arr(10) & "," & arr(11))
+                                        oCmd.Parameters.AddWithValue("@Value", Join(arr, ","))
                                         oCmd.Parameters.AddWithValue("@ACCT", If(VarAcct, ""))
                                         oCmd.Parameters.AddWithValue("@CC", If(VarCC, ""))
                                         oCmd.ExecuteNonQuery()
@@ -172,6 +172,8 @@ Partial Module Module1
                                     ss.ActiveSheet.Cells(i, 6).Text = "Updated"
                                 End While
                             End If
+                            reader.Close()
+                            command.Dispose()
                         End If
                     Next
                 ElseIf Vartext = "EADD" Or Vartext = "EDIS" Or Vartext = "EDEPDIS" Or Vartext = "ESP" Then

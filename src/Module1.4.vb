@@ -175,7 +175,7 @@ Partial Module Module1
                     ss.ActiveSheet.Cells(Rowcnt, 2 + StartCol, Rowcnt, Reader2.FieldCount + StartCol - 1).CellType = dbct
                     ' This row follows the last account row. With Row1=10 and accounts in rows 10
                     ' to 12, the formula is Sum(R[-3]C:R[-1]C).
-                    ss.ActiveSheet.Cells(Rowcnt, 2 + StartCol, Rowcnt, Reader2.FieldCount + StartCol - 1).Formula = "Sum(R[-" & LastField - Row1 & "]C:R[-1]C)"
+                    If LastField > Row1 Then ss.ActiveSheet.Cells(Rowcnt, 2 + StartCol, Rowcnt, Reader2.FieldCount + StartCol - 1).Formula = "Sum(R[-" & LastField - Row1 & "]C:R[-1]C)"
                 Else
                     ' Steps back so that the next section's increment reuses this unused row.
                     Rowcnt = Rowcnt - 1

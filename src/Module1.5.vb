@@ -95,7 +95,7 @@ Partial Module Module1
                         ss.ActiveSheet.ColumnHeader.Cells(1, ii).Text = DepsList(0)
                         ii = ii + 1
                         If Rpt = "ByCC" Then
-                            strSql = strSql & ",Sum(IIF([NL].[CC] = '" & Replace(DepsList(0) & "", "'", "''") & "', " & Flds & ",0)) as '" & DepsList(1) & "'"
+                            strSql = strSql & ",Sum(IIF([NL].[CC] = '" & Replace(DepsList(0) & "", "'", "''") & "', " & Flds & ",0)) as '" & Replace(DepsList(1) & "", "'", "''") & "'"
                         ElseIf Rpt = "ByCompany" Then
                             strSql = strSql & ",Sum(IIF(left([NL].[CC]," & CoDigits & ") = '" & Replace(DepsList(0) & "", "'", "''") & "', " & Flds & ",0)) as '" & DepsList(1) & "'"
                         Else
@@ -263,7 +263,7 @@ Partial Module Module1
                         Rowcnt = Rowcnt + 1
                     Loop           'Sub Cats
 
-                    If MainLoop(3) = True Then
+                    If MainLoop(3) = True And Rowcnt > TOTrow Then
                         PCcount = Rowcnt          'Insert Total Line if SHowSectTot in LayOut =True
                         ss.ActiveSheet.Cells(Rowcnt, StartCol + 1).Text = "Total " & MainLoop(1)
                         ss.ActiveSheet.Rows(Rowcnt).Font = New Font("MS Sans Serif", 10, FontStyle.Bold)

@@ -29,8 +29,8 @@ Partial Module Module1
                         ss.ActiveSheet.Cells(Line, i + 1).Text = reader.Item(i)
                     End If
                 Next
-                Rowcnt = Rowcnt + 1
             End While
+            Rowcnt = Rowcnt + 1
             ' A type with no accounts still takes its row, so the subtotals' R[-n] offsets hold.
             If Rowcnt = Line Then Rowcnt = Rowcnt + 1
         End Using

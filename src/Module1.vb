@@ -80,9 +80,9 @@ Partial Module Module1
                                 ' FEB1 is skipped too.
                                 If Not (Left(sqlReader5.GetName(i), 1) = "F" And IsNumeric(Right(sqlReader5.GetName(i), 1))) Then
                                     Buf1 = sqlReader5.GetName(i)
-                                    Val1 = sqlReader5.Item(i)
-                                    If Not nlColumns.Contains(Buf1) Then
-                                        ' Header does not name a column of NL
+                                    If Not IsDBNull(sqlReader5.Item(i)) Then Val1 = sqlReader5.Item(i)
+                                    If Not nlColumns.Contains(Buf1) OrElse IsDBNull(sqlReader5.Item(i)) Then
+                                        ' Header does not name a column of NL, or the cell is blank
                                     ElseIf sqlReader5.Item(5) = "ENEG" Then
                                         ' OLE DB binds ? markers by position and ignores the
                                         ' parameter names, so the AddWithValue order must match

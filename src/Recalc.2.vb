@@ -106,6 +106,8 @@ Partial Module Recalc
                         Else
                             MyArray_1(y) = FieldList(y)
                         End If
+                    Else
+                        MyArray_1(y) = 0
                     End If
                     ReplDeprArray(y) = ReplDeprArray(y) + MyArray_1(y)
                 Next
@@ -130,6 +132,7 @@ Partial Module Recalc
 
                     FieldList = vartext.Split(","c)
                     For y = 0 To Mnthsfwd - 1
+                        If Trim(FieldList(y)) = "" Then FieldList(y) = "0"
                         CostArray_1(y) = FieldList(y)
                         If CostArray_1(y) = Nothing Or IsDBNull(CostArray_1(y)) Then
                             CostArray_1(y) = 0

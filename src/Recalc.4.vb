@@ -89,7 +89,7 @@ Partial Module Recalc
                 ' DDAYS takes one of three forms. It can be a PRO profile whose 3-character fields
                 ' after the prefix are percentages (Days(3) is chars 10–12), or a 216-character
                 ' string of day counts. Otherwise Ass2 is used for every month.
-                If Left(reader1(2), 3) = "PRO" Then      'REAL Time Periods Test
+                If Left(reader1(2) & "", 3) = "PRO" Then      'REAL Time Periods Test
                     For i = 1 To 11
                         If Not IsDBNull(reader1(2)) And reader1(2) <> "0" Then
                             Days(i) = Mid(reader1(2), 3 * i + 1, 3)
@@ -97,7 +97,7 @@ Partial Module Recalc
                             Days(i) = 0
                         End If
                     Next
-                ElseIf Len(Trim(reader1(2))) = 216 Then  'Look for Date 216 if it is then use the Offset col
+                ElseIf Len(Trim(reader1(2) & "")) = 216 Then  'Look for Date 216 if it is then use the Offset col
                     ' 216 characters hold 72 three-character fields, six blocks of 12. z is the
                     ' 1-based start character: z=1 reads chars 1–36, z=37 the next block.
                     For i = 0 To 11
@@ -126,6 +126,7 @@ Partial Module Recalc
                     For i = 4 To 15
                         MethS(i) = astr(i - 4)
                     Next
+                    MethS(16) = 0
                     vartext = reader1(8)
                     astr = vartext.Split(","c)
                     For i = 0 To 3
@@ -147,7 +148,7 @@ Partial Module Recalc
                     Next
                 End If
                 For i = 1 To 12
-                    If Left(reader1(2), 3) = "PRO" Then
+                    If Left(reader1(2) & "", 3) = "PRO" Then
                         ' Days(4)–Days(8) are the percentages settled in the month and in each of
                         ' the four months after. The balance is the unsettled remainder of months
                         ' i back to i-4, less Days(3)% of months i+1 back to i-4. E.g. Days(4)=50,
@@ -238,7 +239,7 @@ Partial Module Recalc
                     Next
                 Else
                     For i = 0 To 11
-                        If Not IsDBNull(reader1(4)) And reader1(4) <> 0 Then
+                        If Not IsDBNull(reader1(4)) AndAlso reader1(4) <> 0 Then
                             DaysC(i) = reader1(4)
                         Else
                             DaysC(i) = 0

@@ -147,6 +147,9 @@ Partial Module Recalc
                     End If
                     MyCommand.Parameters.AddWithValue("?", If(CCTemp, ""))
 
+                    For i = 0 To 11
+                        Pur(i) = 0
+                    Next i
                     MyReader = MyCommand.ExecuteReader()
                     ' Each group read overwrites Pur, so when several groups come back, the last
                     ' one wins.
@@ -187,6 +190,7 @@ Partial Module Recalc
                             CYPbt(i) = Math.Round(MyReader(i + 1) + myrow(i + 5), 0)
                         Next i
                     Loop
+                    MyReader.Close()
                     For i = nPer - 1 To 11
                         ' Months whose percentage was set to 0 above keep their existing value.
                         If Not BFPbt(i) = Nothing Then

@@ -13,7 +13,7 @@ Partial Module Recalc
         ' to calulate BS lines based on unit quantity and unit prices
         Using cnnOLEDB As New OleDbConnection(strConnection)
             cnnOLEDB.Open()
-            Dim Qty(Mnthsfwd + 1) As Integer
+            Dim Qty(Mnthsfwd + 1) As Double
             SQL = "Select Ref,ACCT,Meth1,Meth2,Meth3,CCName, " & nTSBYPER & " from " & "NL" & VER & " where Meth1='QTYPRICE' and CCName='ENTERRATE' and CC = ?;"
             Dim cmd999881996 As New OleDbCommand(SQL, cnnOLEDB)
             cmd999881996.Parameters.AddWithValue("@CC", CCTemp & "")
@@ -28,7 +28,7 @@ Partial Module Recalc
                         vartext = ZeroStr
                     End If
                     Dim array1 = vartext.Split(New Char() {","c})
-                    ' Qty is Integer, so fractional quantities are rounded when assigned.
+                    ' Qty is Double, so fractional quantities are kept when assigned.
                     Qty(i) = array1(i - 1)
                 Next
                 SQL1 = "Select Ref,ACCT,Meth1,Meth2,Meth3,CCName, " & nTSBYPER & " from " & "NL" & VER & " where ACCT=? and CC = ?;"
@@ -43,7 +43,7 @@ Partial Module Recalc
                         ' period column.
                         Qty(i) = Qty(i) * Reader1(i + 5)
                     Next i
-                    FillAllTS(Reader999881996(1), Qty, 0)
+                    FillAllTS(Reader999881996(1), Array.ConvertAll(Qty, Function(v) CInt(v)), 0)
                 Loop
                 Reader1.Close()
             Loop
@@ -188,9 +188,9 @@ Partial Module Recalc
         'workings for ckecking fca fixed overheads
         Dim data(Mnthsfwd + 1) As Object
         Dim closeB(Mnthsfwd + 1) As Object
-        ' totalCR and prepaid are Integer, so each balance is rounded as it is added.
-        Dim totalCR(Mnthsfwd + 1) As Integer
-        Dim prepaid(Mnthsfwd + 1) As Integer
+        ' totalCR and prepaid are Double, so fractional balances are kept as they are added.
+        Dim totalCR(Mnthsfwd + 1) As Double
+        Dim prepaid(Mnthsfwd + 1) As Double
         Dim accr(Mnthsfwd + 1) As Object
         Dim SQL As String
 
@@ -269,8 +269,8 @@ Partial Module Recalc
             readerA.Close()
 
         End Using
-        FillAllTS("1ACCR", prepaid, Period)
-        FillAllTS("1PREP", totalCR, Period)
+        FillAllTS("1ACCR", Array.ConvertAll(prepaid, Function(v) CInt(v)), Period)
+        FillAllTS("1PREP", Array.ConvertAll(totalCR, Function(v) CInt(v)), Period)
 
     End Sub
 End Module

@@ -127,7 +127,11 @@ Partial Module Recalc
                     Next X
 
                     ' The running balance starts from the brought-forward BFPP figure.
-                    actYTD(0) = DatareaderSets(20)
+                    If IsDBNull(DatareaderSets(20)) Then
+                        actYTD(0) = 0
+                    Else
+                        actYTD(0) = DatareaderSets(20)
+                    End If
 
                     For I = 1 To Mnthsfwd
                         ' For example, BFPP 100, nVal(1) 50 and a raw month value of 200 give 100

@@ -45,6 +45,12 @@ Partial Module Recalc
                             XINV(X) = arr(X)
                         Next
 
+                    Else
+
+                        For X = 0 To Period - 1
+                            XINV(X) = 0
+                        Next
+
                     End If
 
                     For m = 0 To Mnthsfwd - 1
@@ -234,6 +240,14 @@ Partial Module Recalc
                             XINVLN(Z + 1 + y * 12) = arr(Z)
 
                         Next
+
+                    Next
+
+                Else
+
+                    For m = 0 To Mnthsfwd
+
+                        XINVLN(m) = 0
 
                     Next
 

@@ -241,7 +241,7 @@ Public Class FrmDE
                 RowCnt = 0
                 Do While reader.Read()
                     For i = 0 To 5
-                        ss.ActiveSheet.Cells(RowCnt, i).Text = reader(i)
+                        ss.ActiveSheet.Cells(RowCnt, i).Text = If(IsDBNull(reader(i)), "", reader(i))
                     Next i
                     ' The signed value is split into columns: positive goes to Dr, negative goes
                     ' to Cr as a positive number, and zero puts 0 in both. For example, -250 gives
@@ -284,7 +284,7 @@ Public Class FrmDE
                 Dim reader As OleDbDataReader = cmd.ExecuteReader
                 Do While reader.Read()
                     For i = 0 To 5
-                        ss.ActiveSheet.Cells(RowCnt, i).Text = reader(i)
+                        ss.ActiveSheet.Cells(RowCnt, i).Text = If(IsDBNull(reader(i)), "", reader(i))
                     Next i
                     If reader(6) > 0 Then
                         ss.ActiveSheet.Cells(RowCnt, 6).Text = reader(6)
@@ -325,7 +325,11 @@ Public Class FrmDE
             ss.ActiveSheet.ReferenceStyle = ReferenceStyle.R1C1
             ' Sums rows 0 to RowCnt-1 of the same column. For example, with RowCnt = 40, R[-40] is
             ' row 0 and R[-1] is row 39.
-            ss.ActiveSheet.Cells(RowCnt, 6, RowCnt, 12).Formula = "Sum(R[-" & CStr(RowCnt) & "]C:R[-1]C)"
+            If RowCnt > 0 Then
+                ss.ActiveSheet.Cells(RowCnt, 6, RowCnt, 12).Formula = "Sum(R[-" & CStr(RowCnt) & "]C:R[-1]C)"
+            Else
+                ss.ActiveSheet.Cells(RowCnt, 6, RowCnt, 12).Value = 0
+            End If
             ' Net = Opbal-Dr + Adjt-Dr - Opbal-Cr - Adjt-Cr. Final-Dr shows the net when positive,
             ' Final-Cr shows its negation when negative, and BALANCE shows the net itself. For
             ' example, Dr 100 with Adjt-Cr 150 gives Final-Cr 50 and BALANCE -50.
@@ -404,7 +408,7 @@ Public Class FrmDE
                 RowCnt = 0
                 Do While reader.Read()
                     For i = 0 To reader.FieldCount - 1
-                        ss.ActiveSheet.Cells(RowCnt, i).Text = reader(i)
+                        ss.ActiveSheet.Cells(RowCnt, i).Text = If(IsDBNull(reader(i)), "", reader(i))
                     Next i
                     RowCnt += 1
                 Loop
@@ -424,7 +428,11 @@ Public Class FrmDE
             ss.ActiveSheet.Rows(RowCnt).Locked = True
             ss.ActiveSheet.Rows(RowCnt).Font = New Font("MS Sans Serif", 10, FontStyle.Bold)
             ss.ActiveSheet.ReferenceStyle = ReferenceStyle.R1C1
-            ss.ActiveSheet.Cells(RowCnt, 6, RowCnt, 17).Formula = "Sum(R[-" & CStr(RowCnt) & "]C:R[-1]C)"
+            If RowCnt > 0 Then
+                ss.ActiveSheet.Cells(RowCnt, 6, RowCnt, 17).Formula = "Sum(R[-" & CStr(RowCnt) & "]C:R[-1]C)"
+            Else
+                ss.ActiveSheet.Cells(RowCnt, 6, RowCnt, 17).Value = 0
+            End If
 
         End If
 

@@ -77,6 +77,7 @@ Public Class FrmEmp
             Do While FrmReader1.Read
                 ToolStripComboBox2.Items.Add(FrmReader1(0))
             Loop
+            ToolStripComboBox2.Items.Add("0")
 
             If DeptFilter = Nothing Then
                 ToolStripComboBox2.SelectedIndex = 0
@@ -92,7 +93,6 @@ Public Class FrmEmp
         ToolStripComboBox3.Items.Add("HOURS")
         ToolStripComboBox3.Items.Add("%INC")
         ToolStripComboBox3.Text = "GROSS"
-        ToolStripComboBox2.Items.Add("0")
         ToolStripComboBox2.SelectedIndex = 0
 
         Dim ConMenu As New ContextMenu
@@ -673,7 +673,9 @@ Public Class FrmEmp
         Try
             ss.SaveExcel(Filename, CType(20, ExcelSaveFlags))
         Catch ex As Exception
-            MsgBox("Check if file already open")
+            MsgBox(ex.Message)
+            ss.ActiveSheet.ReferenceStyle = ReferenceStyle.R1C1
+            Exit Sub
         End Try
         ss.ActiveSheet.ReferenceStyle = ReferenceStyle.R1C1
         Openxlsx(Filename)

@@ -468,7 +468,7 @@ Public Class FrmFAAcct
             objCmd.Connection = oleDBConnection
             Dim NL(Mnthsfwd + 1) As Object
             For i = 1 To Mnthsfwd
-                NL(i) = 1 * ss.ActiveSheet.Cells(e.Row.ToString, i + 3).Text
+                Double.TryParse(ss.ActiveSheet.Cells(e.Row.ToString, i + 3).Text, NL(i))
             Next i
             Select Case e.Row.ToString
                 Case 2 ' Add

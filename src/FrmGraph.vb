@@ -259,6 +259,12 @@ Public Class FrmGraph
     Private Sub LineCumProfit()
         SS.ActiveSheet.ColumnHeader.Cells(0, 0).Text = " "
         dtTest.Clear()
+        Array.Clear(Sales, 0, Sales.Length)
+        Array.Clear(COS, 0, COS.Length)
+        Array.Clear(Dep, 0, Dep.Length)
+        Array.Clear(OVH, 0, OVH.Length)
+        SS.ActiveSheet.Cells(0, 1, 4, 12).Value = Nothing
+        Try
         SQL = "Select " & Main.DistinctStr & " left(TYPE,1), Sum(" & Main.TS & "_1) AS [Per1], Sum(" & Main.TS & "_2) AS [Per2], Sum(" & Main.TS & "_3) AS [Per3], Sum(" & Main.TS & "_4) AS [Per4], Sum(" & Main.TS & "_5) AS [Per5], Sum(" & Main.TS & "_6) AS [Per6], Sum(" & Main.TS & "_7) AS [Per7], Sum(" & Main.TS & "_8) AS [Per8], Sum(" & Main.TS & "_9) AS [Per9], Sum(" & Main.TS & "_10) AS [Per10], Sum(" & Main.TS & "_11) AS [Per11], Sum(" & Main.TS & "_12) AS [Per12] from NL" & Main.VER & " WHERE (left(TYPE,3)='INC' or left(TYPE,3)='COS' or left(TYPE,1)='O' or left(TYPE,2)='DE') and CC like ? GROUP BY left(TYPE,1);"
         Main.cn.Open()
         Dim cmdLY As New OleDbCommand(SQL, Main.cn)
@@ -285,6 +291,7 @@ Public Class FrmGraph
             ElseIf drLY(0) = "C" Then
                 SS.ActiveSheet.Cells(1, 0).Text = "Cum.COS"
                 For i = 1 To 12
+                    If Not IsDBNull(drLY(i)) Then
                     If i = 1 Then
                         SS.ActiveSheet.Cells(1, i).Text = drLY(i)
                         COS(i) = drLY(i)
@@ -292,10 +299,12 @@ Public Class FrmGraph
                         SS.ActiveSheet.Cells(1, i).Text = COS(i - 1) + drLY(i)
                         COS(i) = COS(i - 1) + drLY(i)
                     End If
+                    End If
                 Next
             ElseIf drLY(0) = "D" Then
                 SS.ActiveSheet.Cells(4, 0).Text = "Cum.Depreciation"
                 For i = 1 To 12
+                    If Not IsDBNull(drLY(i)) Then
                     If i = 1 Then
                         SS.ActiveSheet.Cells(4, i).Text = drLY(i)
                         Dep(i) = drLY(i)
@@ -303,16 +312,19 @@ Public Class FrmGraph
                         SS.ActiveSheet.Cells(4, i).Text = Dep(i - 1) + drLY(i)
                         Dep(i) = Dep(i - 1) + drLY(i)
                     End If
+                    End If
                 Next
             Else
                 SS.ActiveSheet.Cells(3, 0).Text = "Cum.Overheads"
                 For i = 1 To 12
+                    If Not IsDBNull(drLY(i)) Then
                     If i = 1 Then
                         SS.ActiveSheet.Cells(3, i).Text = drLY(i)
                         OVH(i) = drLY(i)
                     Else
                         SS.ActiveSheet.Cells(3, i).Text = OVH(i - 1) + drLY(i)
                         OVH(i) = OVH(i - 1) + drLY(i)
+                    End If
                     End If
                     dtTest.Rows.Add(Strings.Left(Main.Periods(i), 3), Sales(i), Sales(i) - COS(i), Sales(i) - COS(i) - OVH(i) - Dep(i))
 
@@ -350,15 +362,21 @@ Public Class FrmGraph
             SS.ActiveSheet.Cells(9, i).CellType = pctcell
             SS.ActiveSheet.Cells(9, i).Formula = "R[-4]C/R[-9]C"
         Next
+        Finally
         Main.cn.Close()
+        End Try
         DrawGraphLine()
     End Sub
 
     Private Sub LinevBud()
         dtTest.Clear()
+        Array.Clear(Sales, 0, Sales.Length)
+        Array.Clear(COS, 0, COS.Length)
+        Array.Clear(OVH, 0, OVH.Length)
 
         ' Rows left from a profit view are dropped here.
         SS.ActiveSheet.Rows.Count = 3
+        SS.ActiveSheet.Cells(0, 1, 2, 12).Value = Nothing
         ' Summing INC with COS and then negating gives sales less costs. For example, INC -1000
         ' and COS 600 sum to -400, which shows as 400 GP.
         If ToolStripComboBox2.Text = "SALES" Then
@@ -373,6 +391,7 @@ Public Class FrmGraph
         End If
         ' This always reads current-year forecast, budget and last-year actuals, whatever TS is.
         ' Per1-12, Per13-24 and Per25-36 are read back as drLY(i), drLY(i + 12) and drLY(i + 24).
+        Try
         SQL = "Select Distinct Curr, Sum(CYFCT_1) AS [Per1], Sum(CYFCT_2) AS [Per2], Sum(CYFCT_3) AS [Per3], Sum(CYFCT_4) AS [Per4], Sum(CYFCT_5) AS [Per5], Sum(CYFCT_6) AS [Per6], Sum(CYFCT_7) AS [Per7], Sum(CYFCT_8) AS [Per8], Sum(CYFCT_9) AS [Per9], Sum(CYFCT_10) AS [Per10], Sum(CYFCT_11) AS [Per11], Sum(CYFCT_12) AS [Per12], Sum(CYBUD_1) AS [Per13], Sum(CYBUD_2) AS [Per14], Sum(CYBUD_3) AS [Per15], Sum(CYBUD_4) AS [Per16], Sum(CYBUD_5) AS [Per17], Sum(CYBUD_6) AS [Per18], Sum(CYBUD_7) AS [Per19], Sum(CYBUD_8) AS [Per20], Sum(CYBUD_9) AS [Per21], Sum(CYBUD_10) AS [Per22], Sum(CYBUD_11) AS [Per23], Sum(CYBUD_12) AS [Per24], Sum(LYACT_1) AS [Per25], Sum(LYACT_2) AS [Per26], Sum(LYACT_3) AS [Per27], Sum(LYACT_4) AS [Per28], Sum(LYACT_5) AS [Per29], Sum(LYACT_6) AS [Per30], Sum(LYACT_7) AS [Per31], Sum(LYACT_8) AS [Per32], Sum(LYACT_9) AS [Per33], Sum(LYACT_10) AS [Per34], Sum(LYACT_11) AS [Per35], Sum(LYACT_12) AS [Per36] from NL" & Main.VER & " WHERE " & Data & " and CC like ? Group by Curr;"
         Main.cn.Open()
 
@@ -383,6 +402,7 @@ Public Class FrmGraph
         While drLY.Read
             SS.ActiveSheet.Cells(0, 0).Text = "Cum Actual/Fct"
             For i = 1 To 12
+                If Not IsDBNull(drLY(i)) Then
                 If i = 1 Then
                     SS.ActiveSheet.Cells(0, i).Text = -drLY(i)
                     ' In this view COS holds the cumulative budget and OVH the cumulative last
@@ -392,9 +412,11 @@ Public Class FrmGraph
                     SS.ActiveSheet.Cells(0, i).Text = Sales(i - 1) - drLY(i)
                     Sales(i) = Sales(i - 1) - drLY(i)
                 End If
+                End If
             Next
             SS.ActiveSheet.Cells(1, 0).Text = "Cum. Budgeted"
             For i = 1 To 12
+                If Not IsDBNull(drLY(i + 12)) Then
                 If i = 1 Then
                     SS.ActiveSheet.Cells(1, i).Text = -drLY(i + 12)
                     COS(i) = -drLY(i + 12)
@@ -402,9 +424,11 @@ Public Class FrmGraph
                     SS.ActiveSheet.Cells(1, i).Text = COS(i - 1) - drLY(i + 12)
                     COS(i) = COS(i - 1) - drLY(i + 12)
                 End If
+                End If
             Next
             SS.ActiveSheet.Cells(2, 0).Text = "Cum. Last Yr"
             For i = 1 To 12
+                If Not IsDBNull(drLY(i + 24)) Then
                 If i = 1 Then
                     SS.ActiveSheet.Cells(2, i).Text = -drLY(i + 24)
                     OVH(i) = -drLY(i + 24)
@@ -412,11 +436,14 @@ Public Class FrmGraph
                     SS.ActiveSheet.Cells(2, i).Text = OVH(i - 1) - drLY(i + 24)
                     OVH(i) = OVH(i - 1) - drLY(i + 24)
                 End If
+                End If
                 dtTest.Rows.Add(Strings.Left(Main.Periods(i), 3), Sales(i), COS(i), OVH(i))
             Next
         End While
 
+        Finally
         Main.cn.Close()
+        End Try
         DrawGraphLine1()
     End Sub
     Private Sub DrawGraphBar()
@@ -592,6 +619,7 @@ Public Class FrmGraph
 
     Private Sub GetCC()
         'Populate Cost Centres
+        Try
         Main.cn.Open()
         Dim CCDict As New Dictionary(Of String, String)
         SQL = Main.CCSQLStr
@@ -611,7 +639,9 @@ Public Class FrmGraph
         ToolStripComboBox3.ComboBox.DataSource = New BindingSource(CCDict, Nothing)
         ToolStripComboBox3.ComboBox.DisplayMember = "Key"
         ToolStripComboBox3.ComboBox.ValueMember = "Value"
+        Finally
         Main.cn.Close()
+        End Try
     End Sub
 
     Private Sub ToolStripComboBox3_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ToolStripComboBox3.SelectedIndexChanged

@@ -592,7 +592,8 @@ Public Class FrmImportDims
 
             'Update ACCTName
 
-            cmd1.CommandText = "UPDATE NL INNER JOIN NLTEMP ON (NL.ACCT = NLTEMP.NCODE) SET NL.ACCTName = NLTEMP.NNAME"
+            cmd1.CommandText = "UPDATE NL INNER JOIN NLTEMP ON (NL.ACCT = NLTEMP.NCODE) SET NL.ACCTName = NLTEMP.NNAME where left(NL.CC," & CoDigits & ")=?"
+            cmd1.Parameters.AddWithValue("@CC", "" & NCompany)
             cmd1.ExecuteNonQuery()
 
             'Update CC
@@ -809,13 +810,14 @@ Public Class FrmImportDims
                             CatName4 = Replace(drdim5(5), "'", "")
                         End If
 
-                        cmd3.CommandText = "Update NL SET ACCTGP1 = ?,ACCTGP2 = ?,ACCTGP3 = ?,ACCTGP4 = ? WHERE ACCT = ?;"
+                        cmd3.CommandText = "Update NL SET ACCTGP1 = ?,ACCTGP2 = ?,ACCTGP3 = ?,ACCTGP4 = ? WHERE ACCT = ? and left(CC," & CoDigits & ")=?;"
                         cmd3.Parameters.Clear()
                         cmd3.Parameters.AddWithValue("@ACCTGP1", CatName1)
                         cmd3.Parameters.AddWithValue("@ACCTGP2", CatName2)
                         cmd3.Parameters.AddWithValue("@ACCTGP3", CatName3)
                         cmd3.Parameters.AddWithValue("@ACCTGP4", CatName4)
                         cmd3.Parameters.AddWithValue("@ACCT", "" & drdim5(0))
+                        cmd3.Parameters.AddWithValue("@CC", "" & NCompany)
                         cmd3.ExecuteNonQuery()
 
                     Loop

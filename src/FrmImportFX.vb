@@ -145,8 +145,8 @@ L0:
     Private Sub ss_Change(sender As Object, e As ChangeEventArgs) Handles ss.Change
         Dim Sect(12) As Double
         For i = 1 To 12
-            ' 1 * Text forces a number; an empty or non-numeric cell raises an exception.
-            Sect(i) = 1 * ss.ActiveSheet.Cells(e.Row, i + 3).Text
+            ' An empty or non-numeric cell is stored as 0.
+            Double.TryParse(ss.ActiveSheet.Cells(e.Row, i + 3).Text, Sect(i))
         Next
         Using adOLEdbconnection = New OleDbConnection(strConnection)
             adOLEdbconnection.Open()

@@ -253,7 +253,7 @@ Partial Public Class FrmImportTB
                         ' added accounts.
                         If Match = 0 Then
                             For i = 0 To reader1.FieldCount - 1
-                                ss.ActiveSheet.Cells(Rowcnt, i).Text = reader1(i)
+                                ss.ActiveSheet.Cells(Rowcnt, i).Text = If(IsDBNull(reader1(i)), "", reader1(i))
                             Next
                             Rowcnt = Rowcnt + 1
                         End If

@@ -320,7 +320,7 @@ Partial Public Class FrmImportTB
             comCoA.Connection = dtconCoA
             ' Drop table NLTEMP
             comCoA.CommandText = "DROP TABLE NLTEMP;"
-            comCoA.ExecuteNonQuery()
+            If DoesTableExist("NLTEMP") Then comCoA.ExecuteNonQuery()
             ' create new NLTemp from the spreadsheet
             comCoA.CommandText = "SELECT TB.ACCT, TB.CC, TB.TYPE, TB.ACCTName, TB.ACCTGP0 INTO NLTEMP FROM TB IN '" & ToolStripTextBox1.Text & "' 'EXCEL 5.0;'"
             comCoA.ExecuteNonQuery()
@@ -347,12 +347,11 @@ Partial Public Class FrmImportTB
                     Next
                     ss.ActiveSheet.Cells(Rowcnt, 5).Text = "Orphaned Acct Deleted"
                     Rowcnt += 1
-                    ' This removes every NL row with this ACCT whose CC matches the selected
-                    ' pattern, not only the CC of the row just read.
-                    comCoA.CommandText = "Delete FROM [NL] WHERE ACCT = ? and CC like  ?"
+                    ' This removes only the NL row with this ACCT and the CC of the row just read.
+                    comCoA.CommandText = "Delete FROM [NL] WHERE ACCT = ? and CC = ?"
                     comCoA.Parameters.Clear()
                     comCoA.Parameters.AddWithValue("@ACCT", drDelete(0).ToString())
-                    comCoA.Parameters.AddWithValue("@CC", ToolStripComboBox1.Text)
+                    comCoA.Parameters.AddWithValue("@CC", drDelete(2).ToString())
                     comCoA.ExecuteNonQuery()
                 End While
             End If

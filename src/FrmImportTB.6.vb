@@ -92,8 +92,8 @@ Partial Public Class FrmImportTB
                 .ColumnHeader.Cells(0, 4).Text = "ACCTGP0"
                 .ColumnHeader.Cells(0, 5).Text = "Balance"
                 .Columns(5).CellType = dbct
+                Rowcnt = 0
                 If Dbread.HasRows Then
-                    Rowcnt = 0
                     Do While Dbread.Read()
                         For i = 0 To 4
                             .Cells(Rowcnt, i).Text = Dbread(i)
@@ -199,8 +199,8 @@ Partial Public Class FrmImportTB
 
             Dim Dbread As OleDbDataReader = Dbcomm1.ExecuteReader()
             With ss.ActiveSheet
+                Rowcnt = 0
                 If Dbread.HasRows Then
-                    Rowcnt = 0
                     Do While Dbread.Read()
                         If Microsoft.VisualBasic.Left(Dbread(3), 1) = "E" Or Microsoft.VisualBasic.Left(Dbread(3), 1) = "B" Then
                             For i = 0 To 9

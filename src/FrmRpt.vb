@@ -690,7 +690,7 @@ SkipLoop:
                 ss.ActiveSheet.Cells(Rowcnt, 2).Text = ActDR(3) * VATPC / 100
                 ss.ActiveSheet.Cells(Rowcnt, 3).Text = ActDR(7)
 
-                If Len(Trim(ActDR(2))) = 216 Then
+                If Len(Trim(ActDR(2) & "")) = 216 Then
                     ss.ActiveSheet.Cells(Rowcnt, 4).Text = "Days by mnth"
                     If TS = "CYFCT" Then
                         DDays(0) = Mid(ActDR(2), 34, 3)
@@ -715,7 +715,7 @@ SkipLoop:
                     Next
                 End If
 
-                If (ActDR(6) = "ACCRUE") Or (ActDR(6) = "PREPAY" And Len(ActDR(9)) - Len(ActDR(9).Replace(",", "")) = 11) Then
+                If (ActDR(6) = "ACCRUE") Or (ActDR(6) = "PREPAY" AndAlso Not IsDBNull(ActDR(9)) AndAlso Len(ActDR(9)) - Len(ActDR(9).Replace(",", "")) = 11) Then
                     Vartext = ActDR(9)
                     xxx = Vartext.Split(",")
                     For i = 4 To 15
@@ -844,7 +844,7 @@ SkipLoop:
 
                 ss.ActiveSheet.Cells(Rowcnt, 3).Text = ActDR(7)
 
-                If Len(Trim(ActDR(2))) = 216 Then
+                If Len(Trim(ActDR(2) & "")) = 216 Then
                     ss.ActiveSheet.Cells(Rowcnt, 4).Text = "Days by mnth"
                     If TS = "CYFCT" Then
                         Creds(0) = Mid(ActDR(2), 34, 3)
@@ -861,7 +861,7 @@ SkipLoop:
                 Else
                     ss.ActiveSheet.Cells(Rowcnt, 4).Text = "Default Days"
                     For j = 0 To 12
-                        If Not IsDBNull(ActDR(4)) And ActDR(4) <> 0 Then
+                        If Not IsDBNull(ActDR(4)) AndAlso ActDR(4) <> 0 Then
                             Creds(j) = ActDR(4)
                         Else
                             Creds(j) = 0
@@ -869,7 +869,7 @@ SkipLoop:
                     Next
                 End If
 
-                If ((ActDR(6) = "ACCRUE") Or Strings.Left(ActDR(6), 5) = "STOCK") And (Len(ActDR(9)) - Len(ActDR(9).Replace(",", "")) = 11) Then
+                If ((ActDR(6) = "ACCRUE") Or Strings.Left(ActDR(6), 5) = "STOCK") And (Not IsDBNull(ActDR(9)) AndAlso Len(ActDR(9)) - Len(ActDR(9).Replace(",", "")) = 11) Then
                     Vartext = ActDR(9)
                     xxx = Vartext.Split(",")
                     For i = 4 To 15

@@ -115,6 +115,7 @@ Public Class FrmSageDrill
             'add data rows
             If rdr.HasRows Then
                 While rdr.Read()
+                    If Rowcnt >= ss.ActiveSheet.Rows.Count Then ss.ActiveSheet.Rows.Count = Rowcnt * 2
                     For i = 0 To rdr.FieldCount - 1
                         ss.ActiveSheet.Cells(Rowcnt, i).Text = If(IsDBNull(rdr(i)), "", rdr(i))
                     Next

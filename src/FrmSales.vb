@@ -888,9 +888,10 @@ Public Class FrmSales
             ' OOXML produces an .xlsx file, which the ACE "Excel 12.0 Xml" import can read.
             ss.SaveExcel(xlFile, FarPoint.Excel.ExcelSaveFlags.UseOOXMLFormat + FarPoint.Excel.ExcelSaveFlags.SaveAsViewed + FarPoint.Excel.ExcelSaveFlags.SaveCustomColumnHeaders)
         Catch ex As Exception
-            ' Any save error lands here, not only a file held open in Excel, and the file is still
-            ' opened afterwards.
-            MsgBox("Check if file already open")
+            ' A failed save shows the error and the file is not opened.
+            MsgBox(ex.Message)
+            ss.ActiveSheet.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
+            Exit Sub
         End Try
         ss.ActiveSheet.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
         Call Openxlsx(xlFile)
@@ -940,18 +941,20 @@ Public Class FrmSales
                                     If Not IsDBNull(reader2(0)) Then
                                         If reader2(1) <> "Totals" Then
                                             'Check if Vol record exists and then amend
-                                            SQL = "SELECT CC,Customercode,Product,Probability,SMAN,Spare1,Curr,ProductSellPrice,ProductCostPrice FROM Vol where Ref = ?"
+                                            SQL = "SELECT CC,Customercode,Product,Probability,SMAN,Spare1,Curr,ProductSellPrice,ProductCostPrice FROM Vol" & Main.VER & " where Ref = ?"
                                             Dim strCom As New OleDbCommand(SQL, strCon)
                                             strCom.Parameters.AddWithValue("@Ref", reader2(0))
                                             Dim reader As OleDbDataReader = strCom.ExecuteReader
+                                            Dim refFound As Boolean = reader.HasRows
+                                            reader.Close()
                                             ' A Ref that no longer exists in Vol is skipped, not
                                             ' re-created.
-                                            If reader.HasRows Then
+                                            If refFound Then
                                                 ' OLE DB parameters are positional. The 22 values
                                                 ' must be added in the order of the ? marks: nine
                                                 ' fields, twelve periods, then Ref. The parameter
                                                 ' names are ignored.
-                                                cmd.CommandText = "Update Vol Set CC = ?,Customercode = ?,Product = ?,Probability = ?,SMAN = ?,Spare1 = ?,Curr = ?,ProductSellPrice = ?," &
+                                                cmd.CommandText = "Update Vol" & Main.VER & " Set CC = ?,Customercode = ?,Product = ?,Probability = ?,SMAN = ?,Spare1 = ?,Curr = ?,ProductSellPrice = ?," &
                 "ProductCostPrice = ?,CYFCT_1 = ?,CYFCT_2 = ?,CYFCT_3 = ?,CYFCT_4 = ?,CYFCT_5 = ?" &
                 ",CYFCT_6 = ?,CYFCT_7 = ?,CYFCT_8 = ?,CYFCT_9 = ?,CYFCT_10 = ?,CYFCT_11 = ?,CYFCT_12 = ? Where Ref = ?;"
                                                 AddVolParameters(cmd, value)
@@ -965,7 +968,7 @@ Public Class FrmSales
                                         End If
                                     Else
                                         ' A new row receives only the nine descriptive fields.
-                                        cmd.CommandText = "INSERT INTO Vol (CC,Customercode,Product,Probability,SMAN,Spare1,Curr,ProductSellPrice,ProductCostPrice) VALUES(?,?,?,?,?,?,?,?,?);"
+                                        cmd.CommandText = "INSERT INTO Vol" & Main.VER & " (CC,Customercode,Product,Probability,SMAN,Spare1,Curr,ProductSellPrice,ProductCostPrice) VALUES(?,?,?,?,?,?,?,?,?);"
                                         AddVolParameters(cmd, value)
                                         cmd.ExecuteNonQuery()
                                     End If

@@ -1111,7 +1111,7 @@ Public Class FrmStatRpt
                 SS.ActiveSheet.Cells(Rowcnt, 4).Text = "Default Days"
                 ' Only a string of exactly 216 characters is read as three-digit day counts per
                 ' month. Any other length falls back to the single default in ASS2.
-                If Len(Trim(CStr(sdr(2)))) = 216 Then
+                If Len(Trim(CStr(sdr(2) & ""))) = 216 Then
                     SS.ActiveSheet.Cells(Rowcnt, 4).Text = "Days by mnth"
                     ' vd(0) is month 12 of the year before and drives the opening balance. For
                     ' CYFCT it comes from characters 34 to 36; otherwise it comes from the three
@@ -1142,7 +1142,7 @@ Public Class FrmStatRpt
                 ' For accrual and stock methods, an INV string with exactly 11 commas (twelve
                 ' values) replaces the ledger columns. start(4..15) take this year's twelve values
                 ' and start(0..3) take values 9 to 12 of the previous year's string.
-                If ((sdr(6) = "ACCRUE" Or Strings.Left(CStr(sdr(6)), 5) = "STOCK") And Len(sdr(9)) - Len(sdr(9).Replace(",", "")) = 11) Then
+                If ((sdr(6) = "ACCRUE" Or Strings.Left(CStr(sdr(6)), 5) = "STOCK") AndAlso Not IsDBNull(sdr(9)) AndAlso Len(sdr(9)) - Len(sdr(9).Replace(",", "")) = 11) Then
                     vartext = sdr(9)
                     vv = vartext.Split(",")
                     For i = 4 To 15
@@ -1303,7 +1303,7 @@ Public Class FrmStatRpt
                 SS.ActiveSheet.Cells(Rowcnt, 6).Text = CStr(sdr(3) * Main.VATPC / 100)
                 SS.ActiveSheet.Cells(Rowcnt, 5).Text = CStr(sdr(4))
                 SS.ActiveSheet.Cells(Rowcnt, 4).Text = "Default Days"
-                If Len(Trim(CStr(sdr(2)))) = 216 Then
+                If Len(Trim(CStr(sdr(2) & ""))) = 216 Then
                     SS.ActiveSheet.Cells(Rowcnt, 4).Text = "Days by mnth"
                     If Main.TS = "CYFCT" Then
                         vd(0) = CDbl(Mid(CStr(sdr(2)), 34, 3))
@@ -1331,7 +1331,7 @@ Public Class FrmStatRpt
                 End If
                 ' Accruals always, and prepayments only with a twelve-value INV string, take their
                 ' months from INV.
-                If (sdr(6) = "ACCRUE" Or (sdr(6) = "PREPAY" And Len(sdr(9)) - Len(sdr(9).Replace(",", "")) = 11)) Then
+                If (sdr(6) = "ACCRUE" Or (sdr(6) = "PREPAY" AndAlso Not IsDBNull(sdr(9)) AndAlso Len(sdr(9)) - Len(sdr(9).Replace(",", "")) = 11)) Then
                     vartext = sdr(9)
                     vv = vartext.Split(",")
                     For i = 4 To 15

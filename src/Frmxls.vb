@@ -122,6 +122,10 @@ Public Class Frmxls
     End Sub
 
     Private Sub ToolStripButton5_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton5.Click
+        If TextBox1.Text = Nothing Then
+            MsgBox("Please Select Item")
+            Exit Sub
+        End If
         If InStr(ListBox1.SelectedItem, "*") = 1 Then
             File1 = "Favourites\" & TextBox1.Text
         Else

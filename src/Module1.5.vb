@@ -97,9 +97,9 @@ Partial Module Module1
                         If Rpt = "ByCC" Then
                             strSql = strSql & ",Sum(IIF([NL].[CC] = '" & Replace(DepsList(0) & "", "'", "''") & "', " & Flds & ",0)) as '" & Replace(DepsList(1) & "", "'", "''") & "'"
                         ElseIf Rpt = "ByCompany" Then
-                            strSql = strSql & ",Sum(IIF(left([NL].[CC]," & CoDigits & ") = '" & Replace(DepsList(0) & "", "'", "''") & "', " & Flds & ",0)) as '" & DepsList(1) & "'"
+                            strSql = strSql & ",Sum(IIF(left([NL].[CC]," & CoDigits & ") = '" & Replace(DepsList(0) & "", "'", "''") & "', " & Flds & ",0)) as '" & Replace(DepsList(1) & "", "'", "''") & "'"
                         Else
-                            strSql = strSql & ",Sum(IIF(" & Dept & " = '" & Replace(DepsList(0) & "", "'", "''") & "', " & Flds & ",0)) as '" & DepsList(1) & "'"
+                            strSql = strSql & ",Sum(IIF(" & Dept & " = '" & Replace(DepsList(0) & "", "'", "''") & "', " & Flds & ",0)) as '" & Replace(DepsList(1) & "", "'", "''") & "'"
                         End If
                     End While
 

@@ -98,6 +98,7 @@ Partial Module Recalc
 
                 FieldList = vartext.Split(","c)
                 For y = 0 To Mnthsfwd - 1
+                    If Trim(FieldList(y)) = "" Then FieldList(y) = "0"
 
                     If IsDBNull(reader.Item(12)) = False Then
                         ' A stored "0" puts zero into every month rather than splitting the text.

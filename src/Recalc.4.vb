@@ -120,7 +120,7 @@ Partial Module Recalc
                 ' A PREPAY row needs 11 commas (12 values) to use the INV strings; ACCRUE rows
                 ' skip that check. INV{zPer} fills MethS(4..15) for months 1–12, and fields 9–12
                 ' of INV{NM} fill the four months before.
-                If reader1(6) = "ACCRUE" Or (reader1(6) = "PREPAY" And Len(reader1(9)) - Len(reader1(9).Replace(",", "")) = 11) Then
+                If reader1(6) = "ACCRUE" Or (reader1(6) = "PREPAY" AndAlso Not IsDBNull(reader1(9)) AndAlso Len(reader1(9)) - Len(reader1(9).Replace(",", "")) = 11) Then
                     vartext = reader1(9)
                     astr = vartext.Split(","c)
                     For i = 4 To 15
@@ -221,7 +221,7 @@ Partial Module Recalc
                 DepVATNRACumul(i) = 0
             Next
             Do While reader1.Read
-                If Left(reader1(2), 3) = "PRO" Then      'REAL Time Periods Test
+                If Left(reader1(2) & "", 3) = "PRO" Then      'REAL Time Periods Test
                     For i = 1 To 11
                         If Not IsDBNull(reader1(2)) And reader1(2) <> "0" Then
                             DaysC(i) = Mid(reader1(2), 3 * i + 1, 3)
@@ -229,7 +229,7 @@ Partial Module Recalc
                             DaysC(i) = 0
                         End If
                     Next
-                ElseIf Len(Trim(reader1(2))) = 216 Then  'Look for Date 216 if it is then use the Offset col
+                ElseIf Len(Trim(reader1(2) & "")) = 216 Then  'Look for Date 216 if it is then use the Offset col
                     For i = 0 To 11
                         If Not IsDBNull(reader1(2)) And reader1(2) <> "0" And reader1(2) <> 0 Then
                             DaysC(i) = Mid(reader1(2), 3 * i + z, 3)
@@ -248,13 +248,14 @@ Partial Module Recalc
                 End If
 
                 'If vat is flagged as part of the calc then use the PL VAT figures otherwise use the Inv figures
-                If (reader1(6) = "ACCRUE" Or Left(reader1(6), 5) = "STOCK") And (Len(reader1(9)) - Len(reader1(9).Replace(",", "")) = 11) Then
+                If (reader1(6) = "ACCRUE" Or Left(reader1(6), 5) = "STOCK") And (Not IsDBNull(reader1(9)) AndAlso Len(reader1(9)) - Len(reader1(9).Replace(",", "")) = 11) Then
                     vartext = reader1(9)
                     vartext1 = reader1(0)
                     astr = vartext.Split(","c)
                     For i = 4 To 15
                         MethS(i) = astr(i - 4)
                     Next
+                    MethS(16) = 0
                     vartext = reader1(8)
                     astr = vartext.Split(","c)
                     For i = 0 To 3
@@ -272,7 +273,7 @@ Partial Module Recalc
                     Next
                 End If
                 For i = 1 To 12
-                    If Left(reader1(2), 3) = "PRO" Then
+                    If Left(reader1(2) & "", 3) = "PRO" Then
                         ' Holds one row's balance and is overwritten per row; DepVATNRACont
                         ' carries the total.
                         DepVATNRATotal(i) = -(-(MethS(i + 4) + MethS(i + 3) + MethS(i + 2) + MethS(i + 1) + MethS(i) + MethS(i - 1)) * (DaysC(3) / 100) + _

@@ -230,7 +230,7 @@ Partial Module Recalc
                     For rowc = 0 To Invx - 1
                         ' Eleven commas mean twelve comma-separated values for year rowc. Any
                         ' other text is read as twelve fixed 9-character slots.
-                        If Len(readerA(rowc + 10)) - Len(readerA(rowc + 10).Replace(",", "")) = 11 Then
+                        If Not IsDBNull(readerA(rowc + 10)) AndAlso Len(readerA(rowc + 10)) - Len(readerA(rowc + 10).Replace(",", "")) = 11 Then
                             vartext = readerA(rowc + 10)
                             Dim arr1 As String() = vartext.Split(New Char() {","c})
                             For k = 0 To 11
@@ -241,12 +241,16 @@ Partial Module Recalc
                                 ' Slot k covers characters 9k+1 to 9k+9, e.g. k=2 reads characters
                                 ' 19 to 27. A slot past the end of the text counts as 0, and 0 +
                                 ' converts the slot text to a number.
-                                If Mid(readerA(rowc + 10), 9 * k + 1, 9) = Nothing Then accr(k + 1 + rowc * 12) = 0 Else accr(k + 1 + rowc * 12) = 0 + (Mid(readerA(rowc + 10), 9 * k + 1, 9))
+                                If Mid(readerA(rowc + 10) & "", 9 * k + 1, 9) = Nothing Then accr(k + 1 + rowc * 12) = 0 Else accr(k + 1 + rowc * 12) = 0 + (Mid(readerA(rowc + 10), 9 * k + 1, 9))
                             Next
                         End If
                     Next rowc
 
-                    closeB(0) = readerA(20)
+                    If IsDBNull(readerA(20)) Then
+                        closeB(0) = 0
+                    Else
+                        closeB(0) = readerA(20)
+                    End If
                     For i = 1 To Mnthsfwd
                         ' Actuals were negated above, so spending reduces the balance. For
                         ' example, BFPP 500, accrual 100 and actual 300 give closeB(1) = 300.

@@ -63,8 +63,8 @@ Partial Module Recalc
         Dim i As Integer
         Dim actYTD(Mnthsfwd + 1) As Object
         Dim actMTH(Mnthsfwd + 1) As Object
-        Dim nPrep(Mnthsfwd + 1) As Integer
-        Dim nAcc(Mnthsfwd + 1) As Integer
+        Dim nPrep(Mnthsfwd + 1) As Double
+        Dim nAcc(Mnthsfwd + 1) As Double
         Dim nVal(Mnthsfwd + 1) As Object
         Dim Ar() As String
         Using InOleDbConnection As New OleDb.OleDbConnection(strConnection)
@@ -103,7 +103,7 @@ Partial Module Recalc
                     For X = 0 To Invx - 1
                         ' Exactly 11 commas means 12 comma-separated values. Anything else is read
                         ' as consecutive 9-character fixed-width fields.
-                        If Len(DatareaderSets(X + 10)) - Len(DatareaderSets(X + 10).Replace(",", "")) = 11 Then
+                        If Not IsDBNull(DatareaderSets(X + 10)) AndAlso Len(DatareaderSets(X + 10)) - Len(DatareaderSets(X + 10).Replace(",", "")) = 11 Then
                             vartext = DatareaderSets(X + 10)
                             Ar = vartext.Split(","c)
 
@@ -116,7 +116,7 @@ Partial Module Recalc
                             For i = 0 To 11
                                 ' A slice past the end of a short string is empty, equals Nothing,
                                 ' and is taken as 0.
-                                If Mid(DatareaderSets(X + 10), 1 + i * 9, 9) = Nothing Then
+                                If Mid(DatareaderSets(X + 10) & "", 1 + i * 9, 9) = Nothing Then
                                     nVal(i + 1 + X * 12) = 0
                                 Else
                                     nVal(i + 1 + X * 12) = 0 + CDbl(Mid(DatareaderSets(X + 10), 1 + i * 9, 9))
@@ -140,7 +140,7 @@ Partial Module Recalc
                         If actYTD(I) > 0 Then
                             ' Results shift down one slot so that month 1 is at index 0, where
                             ' FillAllTS reads CYFCT_1. Totals add up across every matching row.
-                            ' Assigning to these Integer arrays rounds the balance.
+                            ' These Double arrays keep the fractional balance as it is added.
                             nPrep(I - 1) += actYTD(I)
                             nAcc(I - 1) += 0
                         Else
@@ -158,8 +158,8 @@ Partial Module Recalc
         End Using
 
         ' When no rows match, both accounts are still written with all zeros.
-        FillAllTS("1ACCRS", nAcc, Period)
-        FillAllTS("1PREPS", nPrep, Period)
+        FillAllTS("1ACCRS", Array.ConvertAll(nAcc, Function(v) CInt(v)), Period)
+        FillAllTS("1PREPS", Array.ConvertAll(nPrep, Function(v) CInt(v)), Period)
 
     End Sub
 

@@ -36,7 +36,7 @@ Partial Module Recalc
 
                     ' Actuals from INV1 are used only when it holds exactly 12 comma-separated
                     ' values.
-                    If Period <> 0 And Len(drAddScript(3)) - Len(drAddScript(3).Replace(",", "")) = 11 Then
+                    If Period <> 0 AndAlso Not IsDBNull(drAddScript(3)) AndAlso Len(drAddScript(3)) - Len(drAddScript(3).Replace(",", "")) = 11 Then
 
                         vartext = drAddScript(3)
                         arr = vartext.Split(",")
@@ -237,7 +237,7 @@ Partial Module Recalc
                             ' Year y, month Z lands at index Z+1+12y, one ahead, to line up with
                             ' INTC. For example, year 1, month 0 goes to 13. The top index is
                             ' 12*Invx, which must stay within Mnthsfwd+1.
-                            XINVLN(Z + 1 + y * 12) = arr(Z)
+                            If vartext <> "0" Then XINVLN(Z + 1 + y * 12) = arr(Z) Else XINVLN(Z + 1 + y * 12) = 0
 
                         Next
 

@@ -152,6 +152,14 @@ Public Class ImportTests
         Assert.Equal("Materials|Direct costs|COS|Cost of Sales", Row(dir, "5000", "ACCTName||'|'||ACCTGP0||'|'||TYPE||'|'||Sect"))
         Assert.Null(Row(dir, "7000", "ACCT"))
         Assert.Equal("1CASH", Row(dir, "1CASH", "ACCT"))
+        ' Over the cost centres 001___, the orphan 4000 of 001ABC goes and 4000 of 001FCT, on the sheet, stays with its figures.
+        Exec(Company(dir), "INSERT INTO NL (ACCT,CC,TYPE) VALUES ('4000','001ABC','INC'); UPDATE NL SET CYFCT_1=100 WHERE ACCT='4000'")
+        Ui.Run(Sub()
+                   Dim frm = MyProject.Forms.FrmImportTB
+                   frm.ToolStripComboBox1.Text = "001___"
+                   frm.Button2.PerformClick()
+               End Sub)
+        Assert.Equal("001FCT:100.0", CStr(Scalar(Company(dir), "SELECT group_concat(CC||':'||CYFCT_1) FROM NL WHERE ACCT='4000'")))
     End Sub
 
     <Fact>
@@ -299,6 +307,7 @@ Public Class ImportTests
         Exec(Company(dir), "UPDATE PER SET Period = 2; INSERT INTO CC (CC,Name,myserver,dbase,userid,ncategorycode,Pwd,SingleCC) VALUES ('001___','Co','dims01','Dims','sa',1,'1','-')")
         NL(dir, "4000", "INC", 5, 5)
         NL(dir, "9999", "OVH", 3)
+        Exec(Company(dir), "INSERT INTO NL (ACCT,CC,TYPE,ACCTName) VALUES ('4000','002FCT','INC','Sales Two')")
         Exec(Dims(dir), "INSERT INTO NL_ACCOUNTS (NCODE,NNAME,NCATEGORYCODE1,NMAJORHEADCODE,NOPENBALYEAR,NTURNOVER_C1,NTURNOVER_C2,NTYPE) VALUES " &
              "('4000','Sales UK','FCT',1,0,-100,-120,''), ('1100','Debtors','FCT',8,1000,50,25,'D'); INSERT INTO NL_CATEGORY (NL_CAT_CODE1,NL_CATEGORYNAME) VALUES ('FCT','Forecasting')")
         Ui.Run(Sub()
@@ -322,6 +331,7 @@ Public Class ImportTests
         Assert.Equal("Sales UK|-100.0|-120.0", Row(dir, "4000", "ACCTName||'|'||CYFCT_1||'|'||CYFCT_2"))
         Assert.Equal("001FCT|Forecasting|1050.0|1075.0", Row(dir, "1100", "CC||'|'||ACCTGP0||'|'||CYFCT_1||'|'||CYFCT_2"))
         Assert.Null(Row(dir, "9999", "ACCT"))
+        Assert.Equal(1L, Scalar(Company(dir), "SELECT COUNT(*) FROM NL WHERE ACCT='4000' AND CC='002FCT'"))
     End Sub
 
     <Fact>

@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports FarPoint.Win.Spread
 Imports _peldeRen.My
 
-''' <summary>J3-J9 main window and J37-J41 administration, through MDIParent1's menus and the admin forms.</summary>
+''' <summary>The main window and administration, through MDIParent1's menus and the admin forms.</summary>
 Public Class AdminTests
 
     ' An NL row: ACCT, CC, TYPE, ACCTGP2 (department); ACCTName is ACCT & " name", ACCTGP0 TYPE & "GP".

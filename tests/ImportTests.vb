@@ -4,7 +4,7 @@ Imports ClosedXML.Excel
 Imports FarPoint.Win.Spread
 Imports _peldeRen.My
 
-''' <summary>J32-J36 imports: TB from Excel, FX, Dimensions (SQL Server stand-in), Sage 50 (ODBC DSN stand-in) and the drills.</summary>
+''' <summary>Imports: TB from Excel, FX, Dimensions (SQL Server stand-in), Sage 50 (ODBC DSN stand-in) and the drills.</summary>
 Public Class ImportTests
 
     ' An NL row for 001FCT: ACCT, TYPE, then CYFCT_1.. values.

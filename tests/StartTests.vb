@@ -1,6 +1,6 @@
 Imports _peldeRen.My
 
-''' <summary>J1 start and J2 period drop-down, through FrmLogin, FrmCoSelector and MDIParent1.</summary>
+''' <summary>The start and the period drop-down, through FrmLogin, FrmCoSelector and MDIParent1.</summary>
 Public Class StartTests
 
     <Fact>

@@ -15,15 +15,15 @@ Partial Module Recalc
             cnnOLEDB.Open()
             Dim Qty(Mnthsfwd + 1) As Double
             SQL = "Select Ref,ACCT,Meth1,Meth2,Meth3,CCName, " & nTSBYPER & " from " & "NL" & VER & " where Meth1='QTYPRICE' and CCName='ENTERRATE' and CC = ?;"
-            Dim cmd999881996 As New OleDbCommand(SQL, cnnOLEDB)
-            cmd999881996.Parameters.AddWithValue("@CC", CCTemp & "")
-            Dim Reader999881996 As OleDbDataReader = cmd999881996.ExecuteReader
-            Do While Reader999881996.Read()
+            Dim cmdQty As New OleDbCommand(SQL, cnnOLEDB)
+            cmdQty.Parameters.AddWithValue("@CC", CCTemp & "")
+            Dim ReaderQty As OleDbDataReader = cmdQty.ExecuteReader
+            Do While ReaderQty.Read()
                 For i = 1 To Mnthsfwd
-                    If IsDBNull(Reader999881996(4)) Then
+                    If IsDBNull(ReaderQty(4)) Then
                         vartext = ZeroStr
-                    ElseIf Len(Reader999881996(4)) - Len(Replace(Reader999881996(4), ",", "")) = 71 Or Len(Reader999881996(4)) - Len(Replace(Reader999881996(4), ",", "")) = 119 Then
-                        vartext = Reader999881996(4)
+                    ElseIf Len(ReaderQty(4)) - Len(Replace(ReaderQty(4), ",", "")) = 71 Or Len(ReaderQty(4)) - Len(Replace(ReaderQty(4), ",", "")) = 119 Then
+                        vartext = ReaderQty(4)
                     Else
                         vartext = ZeroStr
                     End If
@@ -34,7 +34,7 @@ Partial Module Recalc
                 SQL1 = "Select Ref,ACCT,Meth1,Meth2,Meth3,CCName, " & nTSBYPER & " from " & "NL" & VER & " where ACCT=? and CC = ?;"
                 Dim cmd1 As New OleDbCommand(SQL1, cnnOLEDB)
                 ' Meth2 of the quantity row names the account whose rows supply the prices.
-                cmd1.Parameters.AddWithValue("@ACCT", Reader999881996(3).ToString())
+                cmd1.Parameters.AddWithValue("@ACCT", ReaderQty(3).ToString())
                 cmd1.Parameters.AddWithValue("@CC", CCTemp & "")
                 Dim Reader1 As OleDbDataReader = cmd1.ExecuteReader
                 Do While Reader1.Read()
@@ -43,7 +43,7 @@ Partial Module Recalc
                         ' period column.
                         Qty(i) = Qty(i) * Reader1(i + 5)
                     Next i
-                    FillAllTS(Reader999881996(1), Array.ConvertAll(Qty, Function(v) CInt(v)), 0)
+                    FillAllTS(ReaderQty(1), Array.ConvertAll(Qty, Function(v) CInt(v)), 0)
                 Loop
                 Reader1.Close()
             Loop

@@ -191,24 +191,24 @@ Public Class FrmGraph
                 SS.ActiveSheet.Cells(1, 0).Text = "COS"
                 For i = 1 To 12
                     If Not IsDBNull(drLY(i)) Then
-                    SS.ActiveSheet.Cells(1, i).Text = drLY(i)
-                    COS(i) = drLY(i)
+                        SS.ActiveSheet.Cells(1, i).Text = drLY(i)
+                        COS(i) = drLY(i)
                     End If
                 Next
             ElseIf drLY(0) = "D" Then
                 SS.ActiveSheet.Cells(4, 0).Text = "Depreciation"
                 For i = 1 To 12
                     If Not IsDBNull(drLY(i)) Then
-                    SS.ActiveSheet.Cells(4, i).Text = drLY(i)
-                    Dep(i) = drLY(i)
+                        SS.ActiveSheet.Cells(4, i).Text = drLY(i)
+                        Dep(i) = drLY(i)
                     End If
                 Next
             Else
                 SS.ActiveSheet.Cells(3, 0).Text = "Overheads"
                 For i = 1 To 12
                     If Not IsDBNull(drLY(i)) Then
-                    SS.ActiveSheet.Cells(3, i).Text = drLY(i)
-                    OVH(i) = drLY(i)
+                        SS.ActiveSheet.Cells(3, i).Text = drLY(i)
+                        OVH(i) = drLY(i)
                     End If
                     ' Chart rows are added only while reading the O group. This relies on I, C and
                     ' D having already filled Sales, COS and Dep, which holds when groups arrive
@@ -292,39 +292,39 @@ Public Class FrmGraph
                 SS.ActiveSheet.Cells(1, 0).Text = "Cum.COS"
                 For i = 1 To 12
                     If Not IsDBNull(drLY(i)) Then
-                    If i = 1 Then
-                        SS.ActiveSheet.Cells(1, i).Text = drLY(i)
-                        COS(i) = drLY(i)
-                    Else
-                        SS.ActiveSheet.Cells(1, i).Text = COS(i - 1) + drLY(i)
-                        COS(i) = COS(i - 1) + drLY(i)
-                    End If
+                        If i = 1 Then
+                            SS.ActiveSheet.Cells(1, i).Text = drLY(i)
+                            COS(i) = drLY(i)
+                        Else
+                            SS.ActiveSheet.Cells(1, i).Text = COS(i - 1) + drLY(i)
+                            COS(i) = COS(i - 1) + drLY(i)
+                        End If
                     End If
                 Next
             ElseIf drLY(0) = "D" Then
                 SS.ActiveSheet.Cells(4, 0).Text = "Cum.Depreciation"
                 For i = 1 To 12
                     If Not IsDBNull(drLY(i)) Then
-                    If i = 1 Then
-                        SS.ActiveSheet.Cells(4, i).Text = drLY(i)
-                        Dep(i) = drLY(i)
-                    Else
-                        SS.ActiveSheet.Cells(4, i).Text = Dep(i - 1) + drLY(i)
-                        Dep(i) = Dep(i - 1) + drLY(i)
-                    End If
+                        If i = 1 Then
+                            SS.ActiveSheet.Cells(4, i).Text = drLY(i)
+                            Dep(i) = drLY(i)
+                        Else
+                            SS.ActiveSheet.Cells(4, i).Text = Dep(i - 1) + drLY(i)
+                            Dep(i) = Dep(i - 1) + drLY(i)
+                        End If
                     End If
                 Next
             Else
                 SS.ActiveSheet.Cells(3, 0).Text = "Cum.Overheads"
                 For i = 1 To 12
                     If Not IsDBNull(drLY(i)) Then
-                    If i = 1 Then
-                        SS.ActiveSheet.Cells(3, i).Text = drLY(i)
-                        OVH(i) = drLY(i)
-                    Else
-                        SS.ActiveSheet.Cells(3, i).Text = OVH(i - 1) + drLY(i)
-                        OVH(i) = OVH(i - 1) + drLY(i)
-                    End If
+                        If i = 1 Then
+                            SS.ActiveSheet.Cells(3, i).Text = drLY(i)
+                            OVH(i) = drLY(i)
+                        Else
+                            SS.ActiveSheet.Cells(3, i).Text = OVH(i - 1) + drLY(i)
+                            OVH(i) = OVH(i - 1) + drLY(i)
+                        End If
                     End If
                     dtTest.Rows.Add(Strings.Left(Main.Periods(i), 3), Sales(i), Sales(i) - COS(i), Sales(i) - COS(i) - OVH(i) - Dep(i))
 
@@ -403,39 +403,39 @@ Public Class FrmGraph
             SS.ActiveSheet.Cells(0, 0).Text = "Cum Actual/Fct"
             For i = 1 To 12
                 If Not IsDBNull(drLY(i)) Then
-                If i = 1 Then
-                    SS.ActiveSheet.Cells(0, i).Text = -drLY(i)
-                    ' In this view COS holds the cumulative budget and OVH the cumulative last
-                    ' year, not cost figures.
-                    Sales(i) = -drLY(i)
-                Else
-                    SS.ActiveSheet.Cells(0, i).Text = Sales(i - 1) - drLY(i)
-                    Sales(i) = Sales(i - 1) - drLY(i)
-                End If
+                    If i = 1 Then
+                        SS.ActiveSheet.Cells(0, i).Text = -drLY(i)
+                        ' In this view COS holds the cumulative budget and OVH the cumulative last
+                        ' year, not cost figures.
+                        Sales(i) = -drLY(i)
+                    Else
+                        SS.ActiveSheet.Cells(0, i).Text = Sales(i - 1) - drLY(i)
+                        Sales(i) = Sales(i - 1) - drLY(i)
+                    End If
                 End If
             Next
             SS.ActiveSheet.Cells(1, 0).Text = "Cum. Budgeted"
             For i = 1 To 12
                 If Not IsDBNull(drLY(i + 12)) Then
-                If i = 1 Then
-                    SS.ActiveSheet.Cells(1, i).Text = -drLY(i + 12)
-                    COS(i) = -drLY(i + 12)
-                Else
-                    SS.ActiveSheet.Cells(1, i).Text = COS(i - 1) - drLY(i + 12)
-                    COS(i) = COS(i - 1) - drLY(i + 12)
-                End If
+                    If i = 1 Then
+                        SS.ActiveSheet.Cells(1, i).Text = -drLY(i + 12)
+                        COS(i) = -drLY(i + 12)
+                    Else
+                        SS.ActiveSheet.Cells(1, i).Text = COS(i - 1) - drLY(i + 12)
+                        COS(i) = COS(i - 1) - drLY(i + 12)
+                    End If
                 End If
             Next
             SS.ActiveSheet.Cells(2, 0).Text = "Cum. Last Yr"
             For i = 1 To 12
                 If Not IsDBNull(drLY(i + 24)) Then
-                If i = 1 Then
-                    SS.ActiveSheet.Cells(2, i).Text = -drLY(i + 24)
-                    OVH(i) = -drLY(i + 24)
-                Else
-                    SS.ActiveSheet.Cells(2, i).Text = OVH(i - 1) - drLY(i + 24)
-                    OVH(i) = OVH(i - 1) - drLY(i + 24)
-                End If
+                    If i = 1 Then
+                        SS.ActiveSheet.Cells(2, i).Text = -drLY(i + 24)
+                        OVH(i) = -drLY(i + 24)
+                    Else
+                        SS.ActiveSheet.Cells(2, i).Text = OVH(i - 1) - drLY(i + 24)
+                        OVH(i) = OVH(i - 1) - drLY(i + 24)
+                    End If
                 End If
                 dtTest.Rows.Add(Strings.Left(Main.Periods(i), 3), Sales(i), COS(i), OVH(i))
             Next

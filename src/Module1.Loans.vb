@@ -150,44 +150,44 @@ Partial Module Module1
                         For i As Integer = 73 To 84
                             Vartext = sdr.Item(9)
                             If Vartext <> "0" Then
-                            Dim parts As String()
-                            parts = Vartext.Split(",")
-                            ss.ActiveSheet.ColumnHeader.Cells(ss.ActiveSheet.ColumnHeader.RowCount - 1, i + 14).Text = "Yr7-" & i - 72
-                            ss.ActiveSheet.Cells(Rowcnt, i + 14).CellType = dbct
-                            ss.ActiveSheet.Cells(Rowcnt, i + 14).Text = parts(i - 73)
+                                Dim parts As String()
+                                parts = Vartext.Split(",")
+                                ss.ActiveSheet.ColumnHeader.Cells(ss.ActiveSheet.ColumnHeader.RowCount - 1, i + 14).Text = "Yr7-" & i - 72
+                                ss.ActiveSheet.Cells(Rowcnt, i + 14).CellType = dbct
+                                ss.ActiveSheet.Cells(Rowcnt, i + 14).Text = parts(i - 73)
                             End If
 
                         Next
                         For i As Integer = 85 To 96
                             Vartext = sdr.Item(10)
                             If Vartext <> "0" Then
-                            Dim parts As String()
-                            parts = Vartext.Split(",")
-                            ss.ActiveSheet.ColumnHeader.Cells(ss.ActiveSheet.ColumnHeader.RowCount - 1, i + 14).Text = "Yr8-" & i - 84
-                            ss.ActiveSheet.Cells(Rowcnt, i + 14).CellType = dbct
-                            ss.ActiveSheet.Cells(Rowcnt, i + 14).Text = parts(i - 85)
+                                Dim parts As String()
+                                parts = Vartext.Split(",")
+                                ss.ActiveSheet.ColumnHeader.Cells(ss.ActiveSheet.ColumnHeader.RowCount - 1, i + 14).Text = "Yr8-" & i - 84
+                                ss.ActiveSheet.Cells(Rowcnt, i + 14).CellType = dbct
+                                ss.ActiveSheet.Cells(Rowcnt, i + 14).Text = parts(i - 85)
                             End If
 
                         Next
                         For i As Integer = 97 To 108
                             Vartext = sdr.Item(11)
                             If Vartext <> "0" Then
-                            Dim parts As String()
-                            parts = Vartext.Split(",")
-                            ss.ActiveSheet.ColumnHeader.Cells(ss.ActiveSheet.ColumnHeader.RowCount - 1, i + 14).Text = "Yr9-" & i - 96
-                            ss.ActiveSheet.Cells(Rowcnt, i + 14).CellType = dbct
-                            ss.ActiveSheet.Cells(Rowcnt, i + 14).Text = parts(i - 97)
+                                Dim parts As String()
+                                parts = Vartext.Split(",")
+                                ss.ActiveSheet.ColumnHeader.Cells(ss.ActiveSheet.ColumnHeader.RowCount - 1, i + 14).Text = "Yr9-" & i - 96
+                                ss.ActiveSheet.Cells(Rowcnt, i + 14).CellType = dbct
+                                ss.ActiveSheet.Cells(Rowcnt, i + 14).Text = parts(i - 97)
                             End If
 
                         Next
                         For i As Integer = 109 To 120
                             Vartext = sdr.Item(12)
                             If Vartext <> "0" Then
-                            Dim parts As String()
-                            parts = Vartext.Split(",")
-                            ss.ActiveSheet.ColumnHeader.Cells(ss.ActiveSheet.ColumnHeader.RowCount - 1, i + 14).Text = "Yr10-" & i - 108
-                            ss.ActiveSheet.Cells(Rowcnt, i + 14).CellType = dbct
-                            ss.ActiveSheet.Cells(Rowcnt, i + 14).Text = parts(i - 109)
+                                Dim parts As String()
+                                parts = Vartext.Split(",")
+                                ss.ActiveSheet.ColumnHeader.Cells(ss.ActiveSheet.ColumnHeader.RowCount - 1, i + 14).Text = "Yr10-" & i - 108
+                                ss.ActiveSheet.Cells(Rowcnt, i + 14).CellType = dbct
+                                ss.ActiveSheet.Cells(Rowcnt, i + 14).Text = parts(i - 109)
                             End If
 
                         Next

@@ -72,18 +72,16 @@ Public Class FrmProfile
         ' This is the hidden Ref in column 0, not the description text.
         Dim mPhaseDescription As String = SS.ActiveSheet.Cells(SS.ActiveSheet.ActiveRowIndex, 0).Text
         If MsgBox("Are you sure you want to delete these records?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-            If SS.ActiveSheet.ActiveRow.Index >= 0 Then
-                Using con As New OleDbConnection(strConnection)
-                    con.Open()
-                    Dim cmd As New OleDbCommand()
-                    cmd.Connection = con
-                    cmd.CommandText = "DELETE FROM Phase where Ref = ?;"
-                    ' OLE DB binds parameters by position, so the "?" name is ignored.
-                    cmd.Parameters.AddWithValue("?", Val(mPhaseDescription))
-                    cmd.ExecuteNonQuery()
-                    con.Close()
-                End Using
-            End If
+            Using con As New OleDbConnection(strConnection)
+                con.Open()
+                Dim cmd As New OleDbCommand()
+                cmd.Connection = con
+                cmd.CommandText = "DELETE FROM Phase where Ref = ?;"
+                ' OLE DB binds parameters by position, so the "?" name is ignored.
+                cmd.Parameters.AddWithValue("?", Val(mPhaseDescription))
+                cmd.ExecuteNonQuery()
+                con.Close()
+            End Using
             List()
         End If
     End Sub

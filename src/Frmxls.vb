@@ -367,8 +367,7 @@ Public Class Frmxls
                 Dim cmd As New OleDbCommand
                 cmd.Connection = conn
                 cmd.CommandText = "DELETE * from Custom where Ref = ?;"
-                ' Ref comes from the hidden column of the active row. A blank cell makes CLng
-                ' raise an error.
+                ' Ref comes from the hidden column of the active row, checked above to hold a number.
                 cmd.Parameters.AddWithValue("@Ref", CLng(SS.ActiveSheet.Cells(SS.ActiveSheet.ActiveRow.Index, 0).Text))
                 cmd.ExecuteNonQuery()
                 conn.Close()

@@ -30,9 +30,9 @@ Partial Module Module1
                     End If
                 Next
             End While
+            ' Each type takes one row, with no accounts or with several currencies, so the
+            ' subtotals' R[-n] offsets hold.
             Rowcnt = Rowcnt + 1
-            ' A type with no accounts still takes its row, so the subtotals' R[-n] offsets hold.
-            If Rowcnt = Line Then Rowcnt = Rowcnt + 1
         End Using
     End Sub
 End Module

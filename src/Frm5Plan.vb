@@ -321,7 +321,7 @@ Public Class Frm5Plan
             ' Fields come back as TYPE=0, ACCT=1, CC=2, ACCTName=3, then the LYACT months at 4..15
             ' and the TSBYPER months from 16, twelve per year: 16..27 is Yr1, 28..39 Yr2, up to
             ' 76..87 for Yr6. Every row(i) index below depends on this order.
-            SQL = "SELECT TYPE,ACCT,CC,ACCTName,LYACT_1,LYACT_2,LYACT_3,LYACT_4,LYACT_5,LYACT_6,LYACT_7,LYACT_8,LYACT_9,LYACT_10,LYACT_11,LYACT_12," & TSBYPER & ",Ref FROM NL WHERE (" & Type1 & ") and CC like ? Order by ACCT;"
+            SQL = "SELECT TYPE,ACCT,CC,ACCTName,LYACT_1,LYACT_2,LYACT_3,LYACT_4,LYACT_5,LYACT_6,LYACT_7,LYACT_8,LYACT_9,LYACT_10,LYACT_11,LYACT_12," & TSBYPER & ",Ref FROM " & Tbl & " WHERE (" & Type1 & ") and CC like ? Order by ACCT,CC;"
             da = New OleDbDataAdapter(SQL, conn)
             da.SelectCommand.Parameters.AddWithValue("?", If(CC, ""))
             ' cb is never used directly. Creating it attaches it to da so that da.Update can build
@@ -344,7 +344,7 @@ Public Class Frm5Plan
                             Vartext1 = ss.ActiveSheet.Cells(RowCnt, 7).Text
                             ' A zero LastYr gives a fraction of 0, so in prev-year mode every Yr1
                             ' month saved here is 0.
-                            If Vartext1 = 0 Then
+                            If Vartext = "" OrElse Vartext1 = "" OrElse Vartext1 = 0 Then
                                 fraction = 0
                             Else
                                 fraction = CDbl(Vartext) / CDbl(Vartext1)
@@ -381,7 +381,7 @@ Public Class Frm5Plan
                             Vartext1 = ss.ActiveSheet.Cells(RowCnt, 8).Text
                             ' A zero previous-year total gives a fraction of 0. In prev-year mode
                             ' months 1-11 then save as 0 and month 12 takes the whole year.
-                            If Vartext1 = 0 Then
+                            If Vartext = "" OrElse Vartext1 = "" OrElse Vartext1 = 0 Then
                                 fraction = 0
                             Else
                                 fraction = CDbl(Vartext) / CDbl(Vartext1)
@@ -423,7 +423,7 @@ Public Class Frm5Plan
                     For i = 40 To 51
                         Vartext = ss.ActiveSheet.Cells(RowCnt, 10).Text
                         Vartext1 = ss.ActiveSheet.Cells(RowCnt, 9).Text
-                        If Vartext1 = 0 Then
+                        If Vartext = "" OrElse Vartext1 = "" OrElse Vartext1 = 0 Then
                             fraction = 0
                         Else
                             fraction = CDbl(Vartext) / CDbl(Vartext1)
@@ -458,7 +458,7 @@ Public Class Frm5Plan
                     For i = 52 To 63
                         Vartext = ss.ActiveSheet.Cells(RowCnt, 11).Text
                         Vartext1 = ss.ActiveSheet.Cells(RowCnt, 10).Text
-                        If Vartext1 = 0 Then
+                        If Vartext = "" OrElse Vartext1 = "" OrElse Vartext1 = 0 Then
                             fraction = 0
                         Else
                             fraction = CDbl(Vartext) / CDbl(Vartext1)
@@ -492,7 +492,7 @@ Public Class Frm5Plan
                     For i = 64 To 75
                         Vartext = ss.ActiveSheet.Cells(RowCnt, 12).Text
                         Vartext1 = ss.ActiveSheet.Cells(RowCnt, 11).Text
-                        If Vartext1 = 0 Then
+                        If Vartext = "" OrElse Vartext1 = "" OrElse Vartext1 = 0 Then
                             fraction = 0
                         Else
                             fraction = CDbl(Vartext) / CDbl(Vartext1)
@@ -526,7 +526,7 @@ Public Class Frm5Plan
                     For i = 76 To 87
                         Vartext = ss.ActiveSheet.Cells(RowCnt, 13).Text
                         Vartext1 = ss.ActiveSheet.Cells(RowCnt, 12).Text
-                        If Vartext1 = 0 Then
+                        If Vartext = "" OrElse Vartext1 = "" OrElse Vartext1 = 0 Then
                             fraction = 0
                         Else
                             fraction = CDbl(Vartext) / CDbl(Vartext1)
@@ -568,7 +568,7 @@ Public Class Frm5Plan
             ' Years 7 to 10 need a second query. Its FCT6 months sit at 4..15 as the base for Yr7,
             ' then FCT7 at 16..27 up to FCT10 at 52..63.
             If Yrsfwd > 6 Then
-                SQL = "SELECT TYPE,ACCT,CC,ACCTName,FCT6_1,FCT6_2,FCT6_3,FCT6_4,FCT6_5,FCT6_6,FCT6_7,FCT6_8,FCT6_9,FCT6_10,FCT6_11,FCT6_12,FCT7_1,FCT7_2,FCT7_3,FCT7_4,FCT7_5,FCT7_6,FCT7_7,FCT7_8,FCT7_9,FCT7_10,FCT7_11,FCT7_12,FCT8_1,FCT8_2,FCT8_3,FCT8_4,FCT8_5,FCT8_6,FCT8_7,FCT8_8,FCT8_9,FCT8_10,FCT8_11,FCT8_12,FCT9_1,FCT9_2,FCT9_3,FCT9_4,FCT9_5,FCT9_6,FCT9_7,FCT9_8,FCT9_9,FCT9_10,FCT9_11,FCT9_12,FCT10_1,FCT10_2,FCT10_3,FCT10_4,FCT10_5,FCT10_6,FCT10_7,FCT10_8,FCT10_9,FCT10_10,FCT10_11,FCT10_12,Ref FROM NL WHERE (" & Type1 & ") and CC like ? Order by ACCT;"
+                SQL = "SELECT TYPE,ACCT,CC,ACCTName,FCT6_1,FCT6_2,FCT6_3,FCT6_4,FCT6_5,FCT6_6,FCT6_7,FCT6_8,FCT6_9,FCT6_10,FCT6_11,FCT6_12,FCT7_1,FCT7_2,FCT7_3,FCT7_4,FCT7_5,FCT7_6,FCT7_7,FCT7_8,FCT7_9,FCT7_10,FCT7_11,FCT7_12,FCT8_1,FCT8_2,FCT8_3,FCT8_4,FCT8_5,FCT8_6,FCT8_7,FCT8_8,FCT8_9,FCT8_10,FCT8_11,FCT8_12,FCT9_1,FCT9_2,FCT9_3,FCT9_4,FCT9_5,FCT9_6,FCT9_7,FCT9_8,FCT9_9,FCT9_10,FCT9_11,FCT9_12,FCT10_1,FCT10_2,FCT10_3,FCT10_4,FCT10_5,FCT10_6,FCT10_7,FCT10_8,FCT10_9,FCT10_10,FCT10_11,FCT10_12,Ref FROM " & Tbl & " WHERE (" & Type1 & ") and CC like ? Order by ACCT,CC;"
                 da = New OleDbDataAdapter(SQL, conn)
                 da.SelectCommand.Parameters.AddWithValue("?", If(CC, ""))
                 Dim cb1 As New OleDbCommandBuilder(da)
@@ -584,7 +584,7 @@ Public Class Frm5Plan
                         For i = 16 To 27
                             Vartext = ss.ActiveSheet.Cells(RowCnt, 14).Text
                             Vartext1 = ss.ActiveSheet.Cells(RowCnt, 13).Text
-                            If Vartext1 = 0 Then
+                            If Vartext = "" OrElse Vartext1 = "" OrElse Vartext1 = 0 Then
                                 fraction = 0
                             Else
                                 fraction = CDbl(Vartext) / CDbl(Vartext1)
@@ -616,7 +616,7 @@ Public Class Frm5Plan
                         For i = 28 To 39
                             Vartext = ss.ActiveSheet.Cells(RowCnt, 15).Text
                             Vartext1 = ss.ActiveSheet.Cells(RowCnt, 14).Text
-                            If Vartext1 = 0 Then
+                            If Vartext = "" OrElse Vartext1 = "" OrElse Vartext1 = 0 Then
                                 fraction = 0
                             Else
                                 fraction = CDbl(Vartext) / CDbl(Vartext1)
@@ -648,7 +648,7 @@ Public Class Frm5Plan
                         For i = 40 To 51
                             Vartext = ss.ActiveSheet.Cells(RowCnt, 16).Text
                             Vartext1 = ss.ActiveSheet.Cells(RowCnt, 15).Text
-                            If Vartext1 = 0 Then
+                            If Vartext = "" OrElse Vartext1 = "" OrElse Vartext1 = 0 Then
                                 fraction = 0
                             Else
                                 fraction = CDbl(Vartext) / CDbl(Vartext1)
@@ -680,7 +680,7 @@ Public Class Frm5Plan
                         For i = 52 To 63
                             Vartext = ss.ActiveSheet.Cells(RowCnt, 17).Text
                             Vartext1 = ss.ActiveSheet.Cells(RowCnt, 16).Text
-                            If Vartext1 = 0 Then
+                            If Vartext = "" OrElse Vartext1 = "" OrElse Vartext1 = 0 Then
                                 fraction = 0
                             Else
                                 fraction = CDbl(Vartext) / CDbl(Vartext1)

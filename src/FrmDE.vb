@@ -521,7 +521,9 @@ Public Class FrmDE
             ' table holds only the data rows.
             For Each row In dt.Rows
                 For i = 6 To 17
-                    If Not IsDBNull(ss.ActiveSheet.Cells(RowCnt, i).Text) Then
+                    If ss.ActiveSheet.Cells(RowCnt, i).Text = "" Then
+                        row(i) = 0
+                    Else
                         row(i) = ss.ActiveSheet.Cells(RowCnt, i).Text
                     End If
                 Next i
@@ -568,8 +570,8 @@ Public Class FrmDE
                     Dim cmd As OleDbCommand = New OleDbCommand
                     cmd.Connection = Conn
                     For i = 0 To RowCnt - 1
-                        Impdr = CDbl(ss.ActiveSheet.Cells(i, 6).Text)
-                        Impcr = CDbl(ss.ActiveSheet.Cells(i, 7).Text)
+                        Impdr = If(ss.ActiveSheet.Cells(i, 6).Text = "", 0, CDbl(ss.ActiveSheet.Cells(i, 6).Text))
+                        Impcr = If(ss.ActiveSheet.Cells(i, 7).Text = "", 0, CDbl(ss.ActiveSheet.Cells(i, 7).Text))
                         Ref = Int(ss.ActiveSheet.Cells(i, 0).Text)
                         ' The net entered amount is Dr minus Cr. For Pd = 1 it is stored directly,
                         ' since there are no earlier periods to subtract.
@@ -610,8 +612,8 @@ Public Class FrmDE
                     Dim cmd As OleDbCommand = New OleDbCommand()
                     cmd.Connection = Conn
                     For i = 0 To RowCnt - 1
-                        Adjdr = CDbl(ss.ActiveSheet.Cells(i, 8).Text)
-                        Adjcr = CDbl(ss.ActiveSheet.Cells(i, 9).Text)
+                        Adjdr = If(ss.ActiveSheet.Cells(i, 8).Text = "", 0, CDbl(ss.ActiveSheet.Cells(i, 8).Text))
+                        Adjcr = If(ss.ActiveSheet.Cells(i, 9).Text = "", 0, CDbl(ss.ActiveSheet.Cells(i, 9).Text))
                         Ref = Int(ss.ActiveSheet.Cells(i, 0).Text)
                         ' Every row's net adjustment is written to CYADJ_1 first, then folded into
                         ' the period column below.

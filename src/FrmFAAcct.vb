@@ -145,7 +145,7 @@ Public Class FrmFAAcct
                     End If
                     Dim ArrInv1() As String = Vartext.Split(","c)
                     For i = 0 To Mnthsfwd - 1
-                        If ArrInv1(i) = vbNullString Then
+                        If i > UBound(ArrInv1) OrElse ArrInv1(i) = vbNullString Then
                             ss.ActiveSheet.Cells(3, i + 4).Text = 0
                         Else
                             ' Disposals are stored as positive figures and shown negative;
@@ -165,7 +165,7 @@ Public Class FrmFAAcct
                     End If
                     Dim ArrInv2() As String = Vartext.Split(","c)
                     For i = 0 To Mnthsfwd - 1
-                        If ArrInv2(i) = vbNullString Then
+                        If i > UBound(ArrInv2) OrElse ArrInv2(i) = vbNullString Then
                             ss.ActiveSheet.Cells(2, i + 4).Text = 0
                             ' Only the first 12 months are kept in Add, which is all the movement
                             ' check below reads.
@@ -187,7 +187,7 @@ Public Class FrmFAAcct
                     End If
                     Dim ArrInv3() As String = Vartext.Split(","c)
                     For i = 0 To Mnthsfwd - 1
-                        If ArrInv3(i) = vbNullString Then
+                        If i > UBound(ArrInv3) OrElse ArrInv3(i) = vbNullString Then
                             ss.ActiveSheet.Cells(5, i + 4).Text = 0
                         Else
                             ss.ActiveSheet.Cells(5, i + 4).Text = ArrInv3(i)
@@ -201,9 +201,10 @@ Public Class FrmFAAcct
                     End If
                     Dim ArrInv14() As String = Vartext.Split(","c)
                     For i = 0 To Mnthsfwd - 1
-                        ' A stored "0" stands for every month being zero.
+                        ' A stored "0" stands for every month being zero, as do months past the
+                        ' end of a shorter list (72 months stored, 120 now forecast).
                         If Not IsDBNull(objReadr(14)) Then
-                            If objReadr(14) = "0" Then
+                            If objReadr(14) = "0" OrElse i > UBound(ArrInv14) Then
                                 ss.ActiveSheet.Cells(14, i + 4).Text = 0
                             Else
                                 ss.ActiveSheet.Cells(14, i + 4).Text = ArrInv14(i)
@@ -273,7 +274,7 @@ Public Class FrmFAAcct
                     End If
                     Dim ArrObj As String() = Vartext.Split(","c)
                     For i = 0 To Mnthsfwd - 1
-                        If ArrObj(i) = vbNullString Then
+                        If i > UBound(ArrObj) OrElse ArrObj(i) = vbNullString Then
                             ss.ActiveSheet.Cells(10, i + 4).Text = 0
                             If i < 12 Then DepDis(i) = 0
                         Else

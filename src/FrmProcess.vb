@@ -173,10 +173,10 @@ Public Class FrmProcess
                 Do While MyReader.Read = True
                     For i = 0 To MyReader.FieldCount - 1
                         ' Null fields leave the cell blank. The stage colouring runs only when a
-                        ' field is not null.
+                        ' field and the Stage are not null.
                         If IsDBNull(MyReader.Item(i)) = False Then
                             ss.ActiveSheet.Cells(r, i).Text = MyReader.Item(i)
-                            If Action1 = "Process" Then
+                            If Action1 = "Process" AndAlso Not IsDBNull(MyReader.Item(2)) Then
                                 ' The stage value sets the colours: 0 marks only Input, 1 adds
                                 ' Review, 2 adds Final.
                                 If MyReader.Item(2) = 0 Then
@@ -208,8 +208,8 @@ Public Class FrmProcess
         Dim VarStage As Object
         Dim VarDept As String
         ' The cell text is converted to a number here. The stage cycles 0 -> 1 -> 2 -> 0.
-        If ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 2).Text < 2 Then
-            VarStage = ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 2).Text + 1
+        If Val(ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 2).Text) < 2 Then
+            VarStage = Val(ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 2).Text) + 1
         Else
             VarStage = 0
         End If
@@ -227,7 +227,7 @@ Public Class FrmProcess
                 ' The grid still holds the stage from before the UPDATE. An old 0 means the
                 ' department just reached Review, so Version1 feeds Version2. An old 1 means it
                 ' reached Final, so Version2 feeds MAIN.
-                If ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 2).Text = 0 Then
+                If Val(ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 2).Text) = 0 Then
                     If MsgBox("Do you want to copy data from Version1 to Version2?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         ' The delete comes first so the department's rows aren't doubled. The
                         ' INSERT below reuses the same single Dept parameter.
@@ -268,7 +268,7 @@ ErrHandle:
         Dim VarDept As String
 
         ' Reversing stops at 0 and copies no data between versions.
-        If ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 2).Text > 0 Then
+        If Val(ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 2).Text) > 0 Then
             VarStage = ss.ActiveSheet.Cells(ss.ActiveSheet.ActiveRow.Index, 2).Text - 1
         Else
             VarStage = 0

@@ -1114,6 +1114,12 @@ Public Class FrmSales
             If Main.Yrsfwd > 5 Then
                 ToolStripComboBox2.Items.Add("ForecastYr6(FCT6)")
             End If
+            If Main.Yrsfwd > 6 Then
+                ToolStripComboBox2.Items.Add("ForecastYr7(FCT7)")
+                ToolStripComboBox2.Items.Add("ForecastYr8(FCT8)")
+                ToolStripComboBox2.Items.Add("ForecastYr9(FCT9)")
+                ToolStripComboBox2.Items.Add("ForecastYr10(FCT10)")
+            End If
             If ToolStripComboBox4.Text <> "QTY" Then
                 ToolStripComboBox2.Items.Add("LastYr(LYACT)")
                 ToolStripComboBox2.Items.Add("PriorYr(PYACT)")

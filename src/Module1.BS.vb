@@ -42,43 +42,48 @@ Partial Module Module1
             cnL.Open()
             Dim reader As OleDbDataReader
             Dim Col As Integer = 0
+            ' Grid column of each pivot value, by name. Each section's crosstab has only the pivot
+            ' values that section posts to, so its fields are placed by name, not by ordinal.
+            Dim PivCol As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
 
             ' Header labels are written only for the crosstab layouts. The "Sum" layout leaves
             ' ColCount at 0 until the first section query raises it.
             If Left(Flds, 3) <> "Sum" Then
                 If Rpt = "ByCC" Then
-                    ' CC names go into row 1 from column 2, excluding MAIN. The header loop
-                    ' further down writes over the same cells.
+                    ' CC names go into the caption row of the column header from column 2,
+                    ' excluding MAIN. The header loop further down writes over the same cells.
                     SQL = "Select CC,Name from CC where " & CCNodeTest & " and CC<>'MAIN' order by CC;"
 
                     Dim cmd As New OleDbCommand(SQL, cnL)
                     reader = cmd.ExecuteReader()
                     Col = 2
                     Do While reader.Read()
-                        ss.ActiveSheet.Cells(1, Col).Text = reader(1)
+                        ss.ActiveSheet.ColumnHeader.Cells(2, Col).Text = reader(1)
                         Col += 1
                     Loop
                     reader.Close()
-                    strSql = "TRANSFORM Sum(" & Flds & ") AS SumOfCYFCT SELECT ACCTGP,ACCTGP0, Sum(" & Flds & ") AS [PLfld] From NL WHERE (left(TYPE,3)='BFA' or left(TYPE,3)='BDE') and CC like '" & CCLike & "' GROUP BY [ACCTGP],[ACCTGP0] PIVOT [NL].[CC];"
+                    strSql = "TRANSFORM Sum(" & Flds & ") AS SumOfCYFCT SELECT ACCTGP,ACCTGP0, Sum(" & Flds & ") AS [PLfld] From NL WHERE (left(TYPE,1)='B' or left(TYPE,1)='E') and CC like '" & CCLike & "' GROUP BY [ACCTGP],[ACCTGP0] PIVOT [NL].[CC];"
                 ElseIf Rpt = "ByDept" Then
-                    strSql = "TRANSFORM Sum(" & Flds & ") AS SumOfCYFCT SELECT ACCTGP,ACCTGP0, Sum(" & Flds & ") AS [PLfld] From NL WHERE (left(TYPE,1)='B') and CC like '" & CCLike & "' GROUP BY [ACCTGP],[ACCTGP0] PIVOT NL." & Dept & ";"
+                    strSql = "TRANSFORM Sum(" & Flds & ") AS SumOfCYFCT SELECT ACCTGP,ACCTGP0, Sum(" & Flds & ") AS [PLfld] From NL WHERE (left(TYPE,1)='B' or left(TYPE,1)='E') and CC like '" & CCLike & "' GROUP BY [ACCTGP],[ACCTGP0] PIVOT NL." & Dept & ";"
                 Else
                     ' Pivoting on the first CoDigits characters merges cost centres that share a
                     ' prefix. With CoDigits 2, "0104" and "0107" both land in column "01".
-                    strSql = "TRANSFORM Sum(" & Flds & ") AS SumOfCYFCT SELECT ACCTGP,ACCTGP0, Sum(" & Flds & ") AS [PLfld] From NL WHERE (left(TYPE,1)='B') and CC like '" & CCLike & "' GROUP BY [ACCTGP],[ACCTGP0] PIVOT left([NL].[CC]," & CoDigits & ");"
+                    strSql = "TRANSFORM Sum(" & Flds & ") AS SumOfCYFCT SELECT ACCTGP,ACCTGP0, Sum(" & Flds & ") AS [PLfld] From NL WHERE (left(TYPE,1)='B' or left(TYPE,1)='E') and CC like '" & CCLike & "' GROUP BY [ACCTGP],[ACCTGP0] PIVOT left([NL].[CC]," & CoDigits & ");"
                 End If
                 Dim cmd2 As New OleDbCommand(strSql, cnL)
                 reader = cmd2.ExecuteReader()
                 ' A crosstab row is ACCTGP, ACCTGP0, the PLfld total, then one field per pivot
-                ' value. So grid column n always shows field ordinal n.
+                ' value. This query takes every B and E type, so it has the pivot values of every
+                ' section below and sets the grid's columns.
                 ColCount = reader.FieldCount
                 Col = 2
-                ss.ActiveSheet.Cells(1, Col).Text = "Total"
+                ss.ActiveSheet.ColumnHeader.Cells(2, Col).Text = "Total"
                 Col += 1
                 ' Column 2 is labelled "Total" for PLfld, and pivot names come from ordinal 3 on.
                 ' With 6 fields, the names of fields 3 to 5 land in columns 3 to 5.
                 For i = 2 To reader.FieldCount - 2
-                    ss.ActiveSheet.Cells(1, Col).Text = reader.GetName(i + 1)
+                    ss.ActiveSheet.ColumnHeader.Cells(2, Col).Text = reader.GetName(i + 1)
+                    PivCol(reader.GetName(i + 1)) = Col
                     Col += 1
                 Next
             Else
@@ -86,7 +91,7 @@ Partial Module Module1
             End If
 
             '******************************************************************
-            Dim TotL(100) As Object
+            Dim TotL(200) As Object
 
             If Left(Flds, 3) = "Sum" Then
                 ' Label and amounts start at ordinals 1 and 2. They line up only when Rollup
@@ -123,15 +128,16 @@ Partial Module Module1
                 ss.ActiveSheet.Cells(Rowcnt, 1).Text = reader(1)
                 ss.ActiveSheet.Cells(Rowcnt, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                 For i = 2 To reader.FieldCount - 1
+                    Dim c As Integer = If(Left(Flds, 3) = "Sum" Or i = 2, i, PivCol(reader.GetName(i)))
                     ' A null means no postings for that pivot value. The cell stays blank and is
                     ' kept out of the totals.
                     If IIf(IsDBNull(reader(i)), False, True) Then
-                        ss.ActiveSheet.Cells(Rowcnt, i).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
-                        ss.ActiveSheet.Cells(Rowcnt, i).CellType = dbct
-                        ss.ActiveSheet.Cells(Rowcnt, i).Text = reader(i)
+                        ss.ActiveSheet.Cells(Rowcnt, c).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
+                        ss.ActiveSheet.Cells(Rowcnt, c).CellType = dbct
+                        ss.ActiveSheet.Cells(Rowcnt, c).Text = reader(i)
                         ' Elements start as Nothing, and late-bound addition treats that as zero
                         ' on the first value.
-                        TotL(i - 1) = TotL(i - 1) + reader(i)
+                        TotL(c - 1) = TotL(c - 1) + reader(i)
                     End If
                 Next
                 Rowcnt += 1
@@ -163,11 +169,12 @@ Partial Module Module1
                 ss.ActiveSheet.Cells(Rowcnt, 1).Text = reader(1)
                 ss.ActiveSheet.Cells(Rowcnt, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                 For i = 2 To reader.FieldCount - 1
+                    Dim c As Integer = If(Left(Flds, 3) = "Sum" Or i = 2, i, PivCol(reader.GetName(i)))
                     If IIf(IsDBNull(reader(i)), False, True) Then
-                        ss.ActiveSheet.Cells(Rowcnt, i).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
-                        ss.ActiveSheet.Cells(Rowcnt, i).CellType = dbct
-                        ss.ActiveSheet.Cells(Rowcnt, i).Text = reader(i)
-                        TotL(i - 1) = TotL(i - 1) + reader(i)
+                        ss.ActiveSheet.Cells(Rowcnt, c).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
+                        ss.ActiveSheet.Cells(Rowcnt, c).CellType = dbct
+                        ss.ActiveSheet.Cells(Rowcnt, c).Text = reader(i)
+                        TotL(c - 1) = TotL(c - 1) + reader(i)
                     End If
                 Next
                 Rowcnt += 1
@@ -197,13 +204,14 @@ Partial Module Module1
                 ss.ActiveSheet.Cells(Rowcnt, 1).Text = reader(1)
                 ss.ActiveSheet.Cells(Rowcnt, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                 For i = 2 To reader.FieldCount - 1
+                    Dim c As Integer = If(Left(Flds, 3) = "Sum" Or i = 2, i, PivCol(reader.GetName(i)))
                     If IIf(IsDBNull(reader(i)), False, True) Then
-                        ss.ActiveSheet.Cells(Rowcnt, i).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
-                        ss.ActiveSheet.Cells(Rowcnt, i).CellType = dbct
-                        ss.ActiveSheet.Cells(Rowcnt, i).Text = reader(i)
+                        ss.ActiveSheet.Cells(Rowcnt, c).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
+                        ss.ActiveSheet.Cells(Rowcnt, c).CellType = dbct
+                        ss.ActiveSheet.Cells(Rowcnt, c).Text = reader(i)
                         ' Loans are added with their stored sign into the same running total as
                         ' the assets.
-                        TotL(i - 1) = TotL(i - 1) + reader(i)
+                        TotL(c - 1) = TotL(c - 1) + reader(i)
                     End If
                 Next
                 Rowcnt += 1
@@ -211,16 +219,16 @@ Partial Module Module1
 
             ss.ActiveSheet.Cells(Rowcnt, 1).Text = "Net Assets"
             ss.ActiveSheet.Cells(Rowcnt, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Bold)
-            ' Totals span the fields of the loans query. A pivot column that appears only in an
-            ' earlier section gets no total cell.
-            For i = 2 To reader.FieldCount - 1
+            ' Totals span every grid column, so a pivot column that appears only in some sections
+            ' still gets its total cell.
+            For i = 2 To ColCount - 1
                 ss.ActiveSheet.Cells(Rowcnt, i).CellType = dbct
                 ss.ActiveSheet.Cells(Rowcnt, i).Text = TotL(i - 1)
                 ss.ActiveSheet.Cells(Rowcnt, i).Font = New Font("MS Sans Serif", 10, FontStyle.Bold)
             Next
 
             '******************************************************************
-            Dim TotE(100) As Object
+            Dim TotE(200) As Object
             ' Equity rows follow directly under Net Assets, with no heading row.
             Rowcnt += 1
 
@@ -243,13 +251,14 @@ Partial Module Module1
                 ss.ActiveSheet.Cells(Rowcnt, 1).Text = reader(1)
                 ss.ActiveSheet.Cells(Rowcnt, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                 For i = 2 To reader.FieldCount - 1
+                    Dim c As Integer = If(Left(Flds, 3) = "Sum" Or i = 2, i, PivCol(reader.GetName(i)))
                     If IIf(IsDBNull(reader(i)), False, True) Then
-                        ss.ActiveSheet.Cells(Rowcnt, i).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
-                        ss.ActiveSheet.Cells(Rowcnt, i).CellType = dbct
+                        ss.ActiveSheet.Cells(Rowcnt, c).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
+                        ss.ActiveSheet.Cells(Rowcnt, c).CellType = dbct
                         ' Equity is shown and totalled with its sign reversed so that it reads
                         ' against Net Assets. A stored -500 is shown as 500.
-                        ss.ActiveSheet.Cells(Rowcnt, i).Text = -reader(i)
-                        TotE(i - 1) = TotE(i - 1) - reader(i)
+                        ss.ActiveSheet.Cells(Rowcnt, c).Text = -reader(i)
+                        TotE(c - 1) = TotE(c - 1) - reader(i)
                     End If
                 Next
                 Rowcnt += 1
@@ -258,7 +267,7 @@ Partial Module Module1
             ss.ActiveSheet.Cells(Rowcnt, 1).Text = "Financed By"
             ss.ActiveSheet.Cells(Rowcnt, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Bold)
 
-            For i = 2 To reader.FieldCount - 1
+            For i = 2 To ColCount - 1
                 ss.ActiveSheet.Cells(Rowcnt, i).CellType = dbct
                 ss.ActiveSheet.Cells(Rowcnt, i).Text = TotE(i - 1)
                 ss.ActiveSheet.Cells(Rowcnt, i).Font = New Font("MS Sans Serif", 10, FontStyle.Bold)
@@ -267,15 +276,15 @@ Partial Module Module1
             Rowcnt += 1
             ss.ActiveSheet.Cells(Rowcnt, 1).Text = "Diff"
 
-            For i = 2 To reader.FieldCount - 1
+            For i = 2 To ColCount - 1
                 ss.ActiveSheet.Cells(Rowcnt, i).CellType = dbct
                 ' This is zero when the ledger balances. For example, Net Assets 500 less Financed
                 ' By 500 gives 0.
                 ss.ActiveSheet.Cells(Rowcnt, i).Text = TotL(i - 1) - TotE(i - 1)
             Next
 
-            ' The column count equals the widest field count, because grid column n holds field
-            ' ordinal n.
+            ' The column count is the widest field count. In the crosstab layouts that is the
+            ' header query, whose pivot values take in those of every section.
             ss.ActiveSheet.Columns.Count = ColCount
             ' Adding 1 keeps the Diff row, which sits at index Rowcnt.
             ss.ActiveSheet.Rows.Count = Rowcnt + 1

@@ -127,12 +127,12 @@ Partial Module Recalc
 
                 Next i
 
-                cmdSql.CommandText = "Update NL Set Inv1='" & strtext1 & "' where ACCT=? and CC = ?"
+                cmdSql.CommandText = "Update NL" & VER & " Set Inv1='" & strtext1 & "' where ACCT=? and CC = ?"
                 cmdSql.Parameters.Clear()
                 cmdSql.Parameters.AddWithValue("?", ACCT)
                 cmdSql.Parameters.AddWithValue("?", CCTemp)
                 cmdSql.ExecuteNonQuery()
-                cmdSql.CommandText = "Update NL Set Inv2='" & strtext2 & "' where ACCT=? and CC = ?"
+                cmdSql.CommandText = "Update NL" & VER & " Set Inv2='" & strtext2 & "' where ACCT=? and CC = ?"
                 cmdSql.Parameters.Clear()
                 cmdSql.Parameters.AddWithValue("?", ACCT)
                 cmdSql.Parameters.AddWithValue("?", CCTemp)
@@ -250,7 +250,7 @@ Partial Module Recalc
                     Inv2Str = ""
 
                     For i = 0 To Mnthsfwd - 1
-                        If Meth3DepPY(i) < 0 Then
+                        If Inv1(i) < 0 Then
                             If i = (Mnthsfwd - 1) Then
                                 Inv2Str = Inv2Str + Trim(-Int(Inv1(i)))
                             Else
@@ -266,7 +266,7 @@ Partial Module Recalc
                     Next i
 
                     ' Writes the Inv3 list to the Ddays account, not the asset row.
-                    cmdSql.CommandText = "Update NL Set Inv3='" & Inv2Str & "' where ACCT=? and CC = ?"
+                    cmdSql.CommandText = "Update NL" & VER & " Set Inv3='" & Inv2Str & "' where ACCT=? and CC = ?"
                     cmdSql.Parameters.Clear()
                     cmdSql.Parameters.AddWithValue("?", reader(2).ToString())
                     cmdSql.Parameters.AddWithValue("?", CCTemp)

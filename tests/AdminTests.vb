@@ -295,7 +295,7 @@ Public Class AdminTests
         NL(dir, "4000", "001FCT", "INC", "SALES")
         NL(dir, "4000", "001FCT", "INC", "OTHER")
         Exec(Company(dir), "CREATE TABLE NL1 AS SELECT * FROM NL; CREATE TABLE NL2 AS SELECT * FROM NL; UPDATE NL1 SET CYFCT_1=7; " &
-             "INSERT INTO Process (CC,Dept) VALUES ('001FCT','SALES')")
+             "INSERT INTO Process (CC,Dept) VALUES ('001FCT','SALES'); INSERT INTO Process (CC,Dept,Stage) VALUES ('001FCT','NEW',NULL)")
         Ui.Run(Sub()
                    Start(dir)
                    ' No menu item opens the stage mode.
@@ -306,6 +306,12 @@ Public Class AdminTests
                    f.ToolStripButton2.PerformClick()
                    f.ToolStripButton3.PerformClick()
                    Assert.Equal("1", f.ss.ActiveSheet.Cells(0, 2).Text)
+                   ' A department with no stage yet advances from 0.
+                   Assert.Equal("", f.ss.ActiveSheet.Cells(1, 2).Text)
+                   f.ss.ActiveSheet.ActiveRowIndex = 1
+                   Ui.Answers.Enqueue(DialogResult.No)
+                   f.ToolStripButton2.PerformClick()
+                   Assert.Equal("1", f.ss.ActiveSheet.Cells(1, 2).Text)
                End Sub)
         Assert.Equal(7.0, CDbl(Scalar(Company(dir), "SELECT CYFCT_1 FROM NL2 WHERE ACCTGP2='SALES'")))
         Assert.Equal(7.0, CDbl(Scalar(Company(dir), "SELECT CYFCT_1 FROM NL WHERE ACCTGP2='SALES'")))

@@ -255,7 +255,11 @@ Partial Public Class FrmNLAcct
                         Exit Sub
                     End If
                 Next i
-                cmd.CommandText = "Update NL" & VER & " Set SDays='" & nSS(0) & nSS(1) & nSS(2) & nSS(3) & nSS(4) & nSS(5) & nSS(6) & nSS(7) & nSS(8) & nSS(9) & nSS(10) & nSS(11) & nSS(12) & nSS(13) & nSS(14) & nSS(15) & nSS(16) & nSS(17) & nSS(18) & nSS(19) & nSS(20) & nSS(21) & nSS(22) & nSS(23) & nSS(24) & nSS(25) & nSS(26) & nSS(27) & nSS(28) & nSS(29) & nSS(30) & nSS(31) & nSS(32) & nSS(33) & nSS(34) & nSS(35) & nSS(36) & nSS(37) & nSS(38) & nSS(39) & nSS(40) & nSS(41) & nSS(42) & nSS(43) & nSS(44) & nSS(45) & nSS(46) & nSS(47) & nSS(48) & nSS(49) & nSS(50) & nSS(51) & nSS(52) & nSS(53) & nSS(54) & nSS(55) & nSS(56) & nSS(57) & nSS(58) & nSS(59) & nSS(60) & nSS(61) & nSS(62) & nSS(63) & nSS(64) & nSS(65) & nSS(66) & nSS(67) & nSS(68) & nSS(69) & nSS(70) & nSS(71) & "' where ACCT='" & Acc & "' and CC like '" & CCTemp & "'"
+                If Yrsfwd > 6 Then
+                    cmd.CommandText = "Update NL" & VER & " Set SDays='" & nSS(0) & nSS(1) & nSS(2) & nSS(3) & nSS(4) & nSS(5) & nSS(6) & nSS(7) & nSS(8) & nSS(9) & nSS(10) & nSS(11) & nSS(12) & nSS(13) & nSS(14) & nSS(15) & nSS(16) & nSS(17) & nSS(18) & nSS(19) & nSS(20) & nSS(21) & nSS(22) & nSS(23) & nSS(24) & nSS(25) & nSS(26) & nSS(27) & nSS(28) & nSS(29) & nSS(30) & nSS(31) & nSS(32) & nSS(33) & nSS(34) & nSS(35) & nSS(36) & nSS(37) & nSS(38) & nSS(39) & nSS(40) & nSS(41) & nSS(42) & nSS(43) & nSS(44) & nSS(45) & nSS(46) & nSS(47) & nSS(48) & nSS(49) & nSS(50) & nSS(51) & nSS(52) & nSS(53) & nSS(54) & nSS(55) & nSS(56) & nSS(57) & nSS(58) & nSS(59) & nSS(60) & nSS(61) & nSS(62) & nSS(63) & nSS(64) & nSS(65) & nSS(66) & nSS(67) & nSS(68) & nSS(69) & nSS(70) & nSS(71) & nSS(72) & nSS(73) & nSS(74) & nSS(75) & nSS(76) & nSS(77) & nSS(78) & nSS(79) & nSS(80) & nSS(81) & nSS(82) & nSS(83) & nSS(84) & nSS(85) & nSS(86) & nSS(87) & nSS(88) & nSS(89) & nSS(90) & nSS(91) & nSS(92) & nSS(93) & nSS(94) & nSS(95) & nSS(96) & nSS(97) & nSS(98) & nSS(99) & nSS(100) & nSS(101) & nSS(102) & nSS(103) & nSS(104) & nSS(105) & nSS(106) & nSS(107) & nSS(108) & nSS(109) & nSS(110) & nSS(111) & nSS(112) & nSS(113) & nSS(114) & nSS(115) & nSS(116) & nSS(117) & nSS(118) & nSS(119) & "' where ACCT='" & Acc & "' and CC like '" & CCTemp & "'"
+                Else
+                    cmd.CommandText = "Update NL" & VER & " Set SDays='" & nSS(0) & nSS(1) & nSS(2) & nSS(3) & nSS(4) & nSS(5) & nSS(6) & nSS(7) & nSS(8) & nSS(9) & nSS(10) & nSS(11) & nSS(12) & nSS(13) & nSS(14) & nSS(15) & nSS(16) & nSS(17) & nSS(18) & nSS(19) & nSS(20) & nSS(21) & nSS(22) & nSS(23) & nSS(24) & nSS(25) & nSS(26) & nSS(27) & nSS(28) & nSS(29) & nSS(30) & nSS(31) & nSS(32) & nSS(33) & nSS(34) & nSS(35) & nSS(36) & nSS(37) & nSS(38) & nSS(39) & nSS(40) & nSS(41) & nSS(42) & nSS(43) & nSS(44) & nSS(45) & nSS(46) & nSS(47) & nSS(48) & nSS(49) & nSS(50) & nSS(51) & nSS(52) & nSS(53) & nSS(54) & nSS(55) & nSS(56) & nSS(57) & nSS(58) & nSS(59) & nSS(60) & nSS(61) & nSS(62) & nSS(63) & nSS(64) & nSS(65) & nSS(66) & nSS(67) & nSS(68) & nSS(69) & nSS(70) & nSS(71) & "' where ACCT='" & Acc & "' and CC like '" & CCTemp & "'"
+                End If
                 cmd.ExecuteNonQuery()
             Else
                 cmd.CommandText = "Update NL" & VER & " Set SDays='0' where ACCT='" & Acc & "' and CC like '" & CCTemp & "'"
@@ -295,6 +299,20 @@ Partial Public Class FrmNLAcct
                     cmd.CommandText = "Update NL" & VER & " Set Inv6='" & nI(60) & "," & nI(61) & "," & nI(62) & "," & nI(63) & "," & nI(64) & "," & nI(65) & "," & nI(66) & "," & nI(67) & "," & nI(68) & "," & nI(69) & "," & nI(70) & "," & nI(71) & " ' where ACCT='" & Acc & "' and CC = '" & CCTemp & "'"
                     cmd.ExecuteNonQuery()
 
+                    If Yrsfwd > 6 Then
+                        cmd.CommandText = "Update NL" & VER & " Set Inv7='" & nI(72) & "," & nI(73) & "," & nI(74) & "," & nI(75) & "," & nI(76) & "," & nI(77) & "," & nI(78) & "," & nI(79) & "," & nI(80) & "," & nI(81) & "," & nI(82) & "," & nI(83) & " ' where ACCT='" & Acc & "' and CC = '" & CCTemp & "'"
+                        cmd.ExecuteNonQuery()
+
+                        cmd.CommandText = "Update NL" & VER & " Set Inv8='" & nI(84) & "," & nI(85) & "," & nI(86) & "," & nI(87) & "," & nI(88) & "," & nI(89) & "," & nI(90) & "," & nI(91) & "," & nI(92) & "," & nI(93) & "," & nI(94) & "," & nI(95) & " ' where ACCT='" & Acc & "' and CC = '" & CCTemp & "'"
+                        cmd.ExecuteNonQuery()
+
+                        cmd.CommandText = "Update NL" & VER & " Set Inv9='" & nI(96) & "," & nI(97) & "," & nI(98) & "," & nI(99) & "," & nI(100) & "," & nI(101) & "," & nI(102) & "," & nI(103) & "," & nI(104) & "," & nI(105) & "," & nI(106) & "," & nI(107) & " ' where ACCT='" & Acc & "' and CC = '" & CCTemp & "'"
+                        cmd.ExecuteNonQuery()
+
+                        cmd.CommandText = "Update NL" & VER & " Set Inv10='" & nI(108) & "," & nI(109) & "," & nI(110) & "," & nI(111) & "," & nI(112) & "," & nI(113) & "," & nI(114) & "," & nI(115) & "," & nI(116) & "," & nI(117) & "," & nI(118) & "," & nI(119) & " ' where ACCT='" & Acc & "' and CC = '" & CCTemp & "'"
+                        cmd.ExecuteNonQuery()
+
+                    End If
 
                     For k = Period + 1 To Mnthsfwd
                         If SS.ActiveSheet.Cells(12, k + 2).Text = Nothing Then

@@ -38,12 +38,13 @@ Partial Module Recalc
                 cmd1.Parameters.AddWithValue("@CC", CCTemp & "")
                 Dim Reader1 As OleDbDataReader = cmd1.ExecuteReader
                 Do While Reader1.Read()
+                    Dim Amt(Mnthsfwd + 1) As Double
                     For i = 1 To Mnthsfwd
                         ' The offset of 5 skips Ref through CCName, so i = 1 reads the first
-                        ' period column.
-                        Qty(i) = Qty(i) * Reader1(i + 5)
+                        ' period column. FillAllTS takes month i at index i - 1.
+                        Amt(i - 1) = Qty(i) * Reader1(i + 5)
                     Next i
-                    FillAllTS(ReaderQty(1), Array.ConvertAll(Qty, Function(v) CInt(v)), 0)
+                    FillAllTS(ReaderQty(1), Array.ConvertAll(Amt, Function(v) CInt(v)), 0)
                 Loop
                 Reader1.Close()
             Loop

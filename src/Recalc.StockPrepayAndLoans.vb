@@ -55,10 +55,10 @@ Partial Module Recalc
 
                     For m = 0 To Mnthsfwd - 1
 
-                        ' sdays holds 72 three-digit day counts. Month m reads characters 3m+1 to
-                        ' 3m+3, so month 2 reads 7 to 9. Any other trimmed length gives zero days
-                        ' for every month.
-                        If Len(Trim(drAddScript(2))) = 12 * 18 Then
+                        ' sdays holds one three-digit day count per forecast month. Month m reads
+                        ' characters 3m+1 to 3m+3, so month 2 reads 7 to 9. Any other trimmed length
+                        ' gives zero days for every month.
+                        If Len(Trim(drAddScript(2))) = 3 * Mnthsfwd Then
                             STKPP(m) = CDbl(Mid(drAddScript(2), 3 * m + 1, 3))
                         Else
                             STKPP(m) = 0

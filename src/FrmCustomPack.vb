@@ -891,7 +891,7 @@ Public Class FrmCustomPack
                 SS1.ActiveSheet.ColumnHeader.Cells(2, 1).Text = "STAT ACCOUNTS BALANCE SHEET"
                 SS1.ActiveSheet.ColumnHeader.Cells(2, 1).Font = New Font("MS Sans Serif", 10, (FontStyle.Bold))
             End If
-            If TType = "5YrPlan" Then
+            If TType = "PlanYronYr" Then
 
                 SS1.ActiveSheet.Columns.Count = 10
                 SS1.ActiveSheet.ColumnHeader.Cells(2, 2).Text = "Prior Yr"

@@ -177,17 +177,17 @@ Public Class FrmStatRpt
             SS.AllowDragFill = True
         End If
         SS.EditModeReplace = True
-        Dim b As Integer
+        Dim b, sh As Integer
         ' Template-building actions work only on the first sheet.
         If Main.Action1 = "StatPL" Or Main.Action1 = "MgtAcctPL" Or Main.Action1 = "SalesForecast" Or Main.Action1 = "OverheadForecast" Then
             b = 0
         Else
             b = SS.Sheets.Count - 1
         End If
-        ' z is a class field that SetPeriodNames also uses as its heading row. Anything called in
-        ' this loop that assigns z changes which sheet comes next.
-        For z = 0 To b
-            SS.ActiveSheetIndex = CInt(z)
+        ' The sheet counter is local: z is a class field that CheckRptFormat and SetPeriodNames
+        ' use as the heading row, so it cannot also count the sheets.
+        For sh = 0 To b
+            SS.ActiveSheetIndex = sh
             SS.ActiveSheet.Protect = False
             SS.ActiveSheet.ColumnHeader.AutoText = HeaderAutoText.Blank
             ' At least 10 columns and rows are kept so the control cells read and written below
@@ -269,7 +269,7 @@ Public Class FrmStatRpt
             ' shows them again.
             For i = 0 To 1 : SS.ActiveSheet.SetRowVisible(i, False) : Next
             For i = 0 To 5 : SS.ActiveSheet.SetColumnVisible(i, False) : Next
-        Next z
+        Next sh
         SS.ActiveSheetIndex = 0
     End Sub
     ''' <summary>

@@ -78,6 +78,7 @@ Partial Module Module1
                 ColCount = reader.FieldCount
                 Col = 2
                 ss.ActiveSheet.ColumnHeader.Cells(2, Col).Text = "Total"
+                PivCol("PLfld") = Col
                 Col += 1
                 ' Column 2 is labelled "Total" for PLfld, and pivot names come from ordinal 3 on.
                 ' With 6 fields, the names of fields 3 to 5 land in columns 3 to 5.
@@ -128,7 +129,7 @@ Partial Module Module1
                 ss.ActiveSheet.Cells(Rowcnt, 1).Text = reader(1)
                 ss.ActiveSheet.Cells(Rowcnt, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                 For i = 2 To reader.FieldCount - 1
-                    Dim c As Integer = If(Left(Flds, 3) = "Sum" Or i = 2, i, PivCol(reader.GetName(i)))
+                    Dim c As Integer = If(Left(Flds, 3) = "Sum", i, PivCol(reader.GetName(i)))
                     ' A null means no postings for that pivot value. The cell stays blank and is
                     ' kept out of the totals.
                     If IIf(IsDBNull(reader(i)), False, True) Then
@@ -169,7 +170,7 @@ Partial Module Module1
                 ss.ActiveSheet.Cells(Rowcnt, 1).Text = reader(1)
                 ss.ActiveSheet.Cells(Rowcnt, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                 For i = 2 To reader.FieldCount - 1
-                    Dim c As Integer = If(Left(Flds, 3) = "Sum" Or i = 2, i, PivCol(reader.GetName(i)))
+                    Dim c As Integer = If(Left(Flds, 3) = "Sum", i, PivCol(reader.GetName(i)))
                     If IIf(IsDBNull(reader(i)), False, True) Then
                         ss.ActiveSheet.Cells(Rowcnt, c).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                         ss.ActiveSheet.Cells(Rowcnt, c).CellType = dbct
@@ -204,7 +205,7 @@ Partial Module Module1
                 ss.ActiveSheet.Cells(Rowcnt, 1).Text = reader(1)
                 ss.ActiveSheet.Cells(Rowcnt, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                 For i = 2 To reader.FieldCount - 1
-                    Dim c As Integer = If(Left(Flds, 3) = "Sum" Or i = 2, i, PivCol(reader.GetName(i)))
+                    Dim c As Integer = If(Left(Flds, 3) = "Sum", i, PivCol(reader.GetName(i)))
                     If IIf(IsDBNull(reader(i)), False, True) Then
                         ss.ActiveSheet.Cells(Rowcnt, c).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                         ss.ActiveSheet.Cells(Rowcnt, c).CellType = dbct
@@ -251,7 +252,7 @@ Partial Module Module1
                 ss.ActiveSheet.Cells(Rowcnt, 1).Text = reader(1)
                 ss.ActiveSheet.Cells(Rowcnt, 1).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                 For i = 2 To reader.FieldCount - 1
-                    Dim c As Integer = If(Left(Flds, 3) = "Sum" Or i = 2, i, PivCol(reader.GetName(i)))
+                    Dim c As Integer = If(Left(Flds, 3) = "Sum", i, PivCol(reader.GetName(i)))
                     If IIf(IsDBNull(reader(i)), False, True) Then
                         ss.ActiveSheet.Cells(Rowcnt, c).Font = New Font("MS Sans Serif", 10, FontStyle.Regular)
                         ss.ActiveSheet.Cells(Rowcnt, c).CellType = dbct

@@ -245,8 +245,8 @@ Partial Public Class FrmImportTB
                 Call IMPAcctgp1()
             End If
 
-            ' Add Sections to Layout
-            If CheckBox5.Checked Then
+            ' Add Sections to Layout, from a sheet that has a Sect column (Cnt = 0)
+            If CheckBox5.Checked AndAlso Cnt = 0 Then
                 Call IMPSect(TBorNL)
             End If
 

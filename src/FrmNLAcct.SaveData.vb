@@ -119,12 +119,12 @@ Partial Public Class FrmNLAcct
                     End If
                 Next i
                 For i = 1 To Mnthsfwd
-                    If SS.ActiveSheet.Cells(0, i + 2).Text <> Nothing Then
-                        If i = Mnthsfwd Then
-                            Vartext1 = Vartext1 & 1 * SS.ActiveSheet.Cells(0, i + 2).Text
-                        Else
-                            Vartext1 = Vartext1 & 1 * SS.ActiveSheet.Cells(0, i + 2).Text & ","
-                        End If
+                    ' A cleared month is kept as 0, so each later month stays in its own place.
+                    If SS.ActiveSheet.Cells(0, i + 2).Text = Nothing Then SS.ActiveSheet.Cells(0, i + 2).Text = 0
+                    If i = Mnthsfwd Then
+                        Vartext1 = Vartext1 & 1 * SS.ActiveSheet.Cells(0, i + 2).Text
+                    Else
+                        Vartext1 = Vartext1 & 1 * SS.ActiveSheet.Cells(0, i + 2).Text & ","
                     End If
                 Next i
                 If Meth = "QTYPRICE" Then

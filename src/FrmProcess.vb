@@ -299,15 +299,16 @@ ErrHandle:
             With MyConnection
                 Dim command As New OleDbCommand
                 command.Connection = MyConnection
-                ' Writes every grid row, each keyed by the Dept in column 1. Blank cells are
-                ' stored as empty strings. The loop uses the class field r, which List resets.
+                ' Writes every grid row, each keyed by its CC in column 0 and Dept in column 1. Blank
+                ' cells are stored as empty strings. The loop uses the class field r, which List resets.
                 For r = 0 To ss.ActiveSheet.Rows.Count - 1
-                    command.CommandText = "UPDATE Process Set Gross = ?, erNIC = ?, erPen = ? where Dept=?;"
+                    command.CommandText = "UPDATE Process Set Gross = ?, erNIC = ?, erPen = ? where Dept=? and CC=?;"
                     command.Parameters.Clear()
                     command.Parameters.AddWithValue("?", ss.ActiveSheet.Cells(r, 2).Text & "")
                     command.Parameters.AddWithValue("?", ss.ActiveSheet.Cells(r, 3).Text & "")
                     command.Parameters.AddWithValue("?", ss.ActiveSheet.Cells(r, 4).Text & "")
                     command.Parameters.AddWithValue("?", ss.ActiveSheet.Cells(r, 1).Text & "")
+                    command.Parameters.AddWithValue("?", ss.ActiveSheet.Cells(r, 0).Text & "")
                     command.ExecuteNonQuery()
                 Next
 

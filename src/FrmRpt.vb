@@ -176,6 +176,9 @@ SkipLoop:
                 ss.ActiveSheet.Rows.Count = Rowcnt + 1
                 ss.Sheets(x - 1).SheetName = "Yr" & x
             Next
+            ' Each year set Action1 to its own view; the pack's name comes back so a new cost
+            ' centre or view rebuilds the whole pack.
+            Action1 = "PlanPack"
             ss.ActiveSheetIndex = 0
         ElseIf Action1 = "MgtPack" Then
             ToolStripComboBox1.Visible = False
@@ -248,7 +251,7 @@ SkipLoop:
             fld = "SUM(" & TS & "_1) AS [Per1], SUM(" & TS & "_2) AS [Per2], SUM(" & TS & "_3) AS [Per3], SUM(" & TS & "_4) AS [Per4], SUM(" & TS & "_5) AS [Per5], SUM(" & TS & "_6) AS [Per6], SUM(" & TS & "_7) AS [Per7], SUM(" & TS & "_8) AS [Per8], SUM(" & TS & "_9) AS [Per9], SUM(" & TS & "_10) AS [Per10], SUM(" & TS & "_11) AS [Per11], SUM(" & TS & "_12) AS [Per12],(SUM(" & TS & "_1) + SUM(" & TS & "_2) + SUM(" & TS & "_3) + SUM(" & TS & "_4) + SUM(" & TS & "_5) + SUM(" & TS & "_6) + SUM(" & TS & "_7) + SUM(" & TS & "_8) + SUM(" & TS & "_9) + SUM(" & TS & "_10) + SUM(" & TS & "_11) + SUM(" & TS & "_12)) AS [Tot]"
             PL(ss, fld, "-", "ACCTGP,ACCTGP0", False, 0, 0)
             ss.Sheets(6).SheetName = "SchF"
-
+            Action1 = "MgtPack"
             ss.ActiveSheetIndex = 0
             ss.Height = 780
         ElseIf Strings.Left(Action1, 8) = "Accruals" Then

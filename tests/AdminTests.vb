@@ -323,7 +323,7 @@ Public Class AdminTests
     Public Sub DepartmentCodes_FromStaffLookUpAnAccountAndSave()
         Dim dir = NewData()
         NL(dir, "7000", "001FCT", "OVH", "SALES")
-        Exec(Company(dir), "INSERT INTO Process (CC,Dept) VALUES ('001FCT','SALES')")
+        Exec(Company(dir), "INSERT INTO Process (CC,Dept) VALUES ('001FCT','SALES'); INSERT INTO Process (CC,Dept,Gross) VALUES ('002FCT','SALES','9000')")
         Ui.Run(Sub()
                    Start(dir)
                    Window().StaffToolStripMenuItem.PerformClick()
@@ -336,7 +336,8 @@ Public Class AdminTests
                    lookup.ToolStripButton1.PerformClick()
                    f.ToolStripButton5.PerformClick()
                End Sub)
-        Assert.Equal("7000", Scalar(Company(dir), "SELECT Gross FROM Process"))
+        ' Each row keeps its own CC's codes: SALES of 002FCT keeps 9000.
+        Assert.Equal("001FCT:7000,002FCT:9000", Scalar(Company(dir), "SELECT group_concat(CC||':'||Gross) FROM Process"))
     End Sub
 
     <Fact>

@@ -142,6 +142,7 @@ Public Class ImportTests
                    Start(dir)
                    Dim frm = ImportTB(f)
                    frm.ComboBox1.Text = "TB"
+                   frm.CheckBox5.Checked = True
                    frm.Button2.PerformClick()
                    Dim sh = frm.ss.ActiveSheet
                    Assert.Equal({"7000", "Orphaned ACCT Deleted"}, {sh.Cells(0, 0).Text, sh.Cells(0, 6).Text})
